@@ -1,0 +1,4 @@
+Partial Public Class FormFirst
+    Inherits System.Windows.Forms.Form
+
+End Class

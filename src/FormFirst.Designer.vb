@@ -1,0 +1,53 @@
+Partial Class FormFirst
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SplitContBase As SplitContainer
+    Friend WithEvents PbExportAscii As PictureBox
+    Friend WithEvents PbSettings As PictureBox
+    Friend WithEvents PbHome As PictureBox
+    Friend WithEvents DgvCharacteristics As DataGridView
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents StatusFirst As ToolStripStatusLabel
+    Friend WithEvents PbExportExcel As PictureBox
+    Friend WithEvents PbImportQdas As PictureBox
+    Friend WithEvents PbInfo As PictureBox
+    Friend WithEvents LblCharacteristics As Label
+    Friend WithEvents LblCharacteristicValues As Label
+    Friend WithEvents DgvCharacteristicProperties As DataGridView
+    Friend WithEvents TlpSettings As TableLayoutPanel
+    Friend WithEvents PanThemes As Panel
+    Friend WithEvents LblThemeDark As Label
+    Friend WithEvents LblThemes As Label
+    Friend WithEvents LblLanguage As Label
+    Friend WithEvents LblOutputPath As Label
+    Friend WithEvents LblMinimizeToTray As Label
+    Friend WithEvents LblMultilineComments As Label
+    Friend WithEvents LblExcel As Label
+    Friend WithEvents SplitContSettings As SplitContainer
+    Friend WithEvents LblSettings As Label
+    Friend WithEvents BtOutputPath As Button
+    Friend WithEvents LblGeneral As Label
+    Friend WithEvents ChbMinimizeToTray As CheckBox
+    Friend WithEvents TogThemes As CustControl.CustomToggleButton
+    Friend WithEvents TbOutputPath As CustControl.CustomTextBox
+    Friend WithEvents TogButTheme As CustControl.CustomToggleButton
+    Friend WithEvents ChbMultilineComments As CheckBox
+    Friend WithEvents LblExcelHeader As Label
+    Friend WithEvents DgvXlHeaderTraces As DataGridView
+    Friend WithEvents PanReportFormat As Panel
+    Friend WithEvents BtLoadXlConfig As Button
+    Friend WithEvents BtSaveXlConfig As Button
+    Friend WithEvents DgvReportData As DataGridView
+    Friend WithEvents LblCfgReportData As Label
+    Friend WithEvents TraceFieldNameDgvTbColumn As DataGridViewTextBoxColumn
+    Friend WithEvents UseTraceFieldDgvChbColumn As DataGridViewCheckBoxColumn
+    Friend WithEvents ExcelColumnDgvTbColumn As DataGridViewTextBoxColumn
+    Friend WithEvents ExcelRowDgvTbColumn As DataGridViewTextBoxColumn
+    Friend WithEvents HeaderTraceFieldBindingSource As BindingSource
+    Friend WithEvents ExcelReportBindingSource As BindingSource
+    Friend WithEvents ContextMenuStrip1 As ContextMenuStrip
+    Friend WithEvents DeleteRowToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents LblFeatureFilterExcel As Label
+    Friend WithEvents TbXlConfigFile As CustControl.CustomTextBox
+    Friend WithEvents LblOutputFile As Label
+End Class
