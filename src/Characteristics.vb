@@ -100,16 +100,6 @@ Public Class KFields
     Public Property K2003 As String = ""
 End Class
 
-Public Class ClsTrace
-    Public Property Name_ As String
-    Public Property Value_ As String
-    Public Property Descr_ As String
-
-    Public Overrides Function ToString() As String
-        Return $"{ Name_ } - { Value_ } - { Descr_ }"
-    End Function
-End Class
-
 Public Class ClsDimList
     ''' <summary>
     ''' Not initialized, so Item is Nothing until a dictionary is assigned.

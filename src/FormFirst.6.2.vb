@@ -42,50 +42,6 @@ Partial Public Class FormFirst
 
     End Sub
 
-    Private Sub DgvCellsReadOnly()
-
-        Try
-            Dim ro_msg As String
-            ro_msg = My.Resources.ResourceManager.GetString("CbExcelDesignType0", CultureInfo.InvariantCulture)
-            With DgvReportData
-                ' Compared upper-cased, so "Column" and "COLUMN" behave alike. In column format
-                ' rows 4 to 6 lock column 3 and the other rows lock column 2; any other format
-                ' does the reverse. Rows 16 to 20 keep both editable.
-                Select Case ExcelReport.ReportFormat.ToUpper
-                    Case "COLUMN"
-                        For i As Integer = 0 To .RowCount - 1
-                            Select Case i
-                                Case 4 To 6
-                                    .Item(3, i).ReadOnly = True
-                                Case 16 To 20
-
-                                Case Else
-                                    .Item(2, i).ReadOnly = True
-                            End Select
-                        Next
-                        Exit Select
-                    Case Else
-                        For j As Integer = 0 To .RowCount - 1
-                            Select Case j
-                                Case 4 To 6
-                                    .Item(2, j).ReadOnly = True
-                                Case 16 To 20
-
-                                Case Else
-                                    .Item(3, j).ReadOnly = True
-                            End Select
-                        Next
-                        Exit Select
-
-                End Select
-            End With
-
-        Catch ex As Exception
-            WriteErrorMessage(ex, True)
-        End Try
-
-    End Sub
-
     Private Sub FillXlHeaderTraces()
         Try
             With DgvXlHeaderTraces
