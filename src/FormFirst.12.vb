@@ -261,7 +261,7 @@ Partial Public Class FormFirst
             ' The filtered list replaces the shared UsedCharList, which the writers below use.
             UsedCharList = OutputList(UsedCharList)
             If UsedCharList?.Count > 0 Then
-                If dType = XlDesignType.XlLastValue Then
+                If dType = XlDesignType.Default Then
                     If ExcelReport.UseExcelInterop Then
                         'computer with installed MS-Office-Excel
                         export = Mdl_XlDefault.CreateExcelData(export, StStripFirst)

@@ -69,11 +69,11 @@ Partial Public Class FormFirst
 
                     Dim infoMsg As String
 
-                    ' Only the XlRight and XlDown layouts can produce a report. Any other
+                    ' Only the Row and Column layouts can produce a report. Any other
                     ' ReportFormat value is treated as a missing configuration and is reported
                     ' both in the status bar and in an error box.
                     Select Case ExcelReport.ReportFormat
-                        Case XlDirection.XlRight, XlDirection.XlDown
+                        Case XlDirection.Row, XlDirection.Column
                             AppSettings.Export = ExportType.EXCEL
 
                             If AllDimensions.Count > 1 Then

@@ -558,14 +558,14 @@ Partial Public Class FormFirst
                 Dim fValue = r.Cells(0).Value.ToString
                 If String.IsNullOrWhiteSpace(fValue) Then Continue For
                 Dim alreadyExist As Boolean = If(AppSettings.Import = ImportType.QUINDOS,
-                                                 hTrace.HeaderTraceFields?.Any(Function(x) x.Name.Equals(fValue,
+                                                 hTrace.eg?.Any(Function(x) x.Name.Equals(fValue,
                                                                                                          StringComparison.OrdinalIgnoreCase)),
-                                                 hTrace.HeaderTraceFields?.Any(Function(x) x.Name.Equals(fValue)))
+                                                 hTrace.eg?.Any(Function(x) x.Name.Equals(fValue)))
                 If alreadyExist Then Continue For
-                hTrace.HeaderTraceFields.Add(New Asc_Header With {.Name = fValue, .Description = r.Cells(1).FormattedValue?.ToString})
+                hTrace.eg.Add(New Asc_Header With {.Name = fValue, .Description = r.Cells(1).FormattedValue?.ToString})
             Next
 
-            AsciiReport.HeaderTraceFields.HeaderTraceFields = hTrace.HeaderTraceFields
+            AsciiReport.HeaderTraceFields.eg = hTrace.eg
 
             FillHeaderTraces(DgvHeader)
 

@@ -17,10 +17,12 @@ Module Mdl_Extensions
     ''' DoubleBuffered is a protected member of Control, so reflection on the runtime type is the
     ''' only way to switch it from outside the control.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub DoubleBuffered(c As Control, Optional setting As Boolean = True)
         c.GetType().GetProperty("DoubleBuffered", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(c, setting, Nothing)
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub DoubleBufferedTlp(tlp As TableLayoutPanel, Optional setting As Boolean = True)
         tlp.GetType().GetProperty("DoubleBuffered", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(tlp, setting, Nothing)
     End Sub
@@ -49,6 +51,7 @@ Module Mdl_Extensions
     End Sub
 
     <DebuggerStepThrough()>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub WriteErrorMessage(exception As Exception, Optional showMsg As Boolean = True, <System.Runtime.CompilerServices.CallerMemberName()> Optional caller As String = Nothing,
                                  Optional msgIcon As MessageBoxIcon = MessageBoxIcon.Error)
         ' Frame 0 is this method itself, so errors raised while reporting are titled with its own
@@ -109,6 +112,7 @@ Module Mdl_Extensions
     End Sub
 
     <DebuggerStepThrough()>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub ShowErrorMessage(exception As Exception, strFile As String, Optional onlyPath As Boolean = True)
         Dim strStackTrace As String = exception.StackTrace.ToString
         Dim strConfig As String
@@ -146,6 +150,7 @@ Module Mdl_Extensions
     End Sub
 
     <DebuggerStepThrough()>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function IsDirectory(ByVal sPath As String) As Boolean
         Try
             ' Any failure, such as a missing path, makes the function return False.
@@ -176,6 +181,7 @@ Module Mdl_Extensions
         Return Nothing
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function IsSelected(item As Characteristic) As Boolean
         Try
             ' 0 selects every item and -1 selects none. Any other value is read digit by digit as

@@ -1171,14 +1171,14 @@ Module Mdl_Functions
 
    ''' <summary>
    ''' Checks that the report entry at position 7 of the Excel design is in use and placed: a
-   ''' vertical report needs its Row, and any other direction needs its Column. Otherwise a topmost
+   ''' column report needs its Row, and any other direction needs its Column. Otherwise a topmost
    ''' warning is shown and False is returned; errors also give False.
    ''' </summary>
    Public Function CharacteristicsAvailable() As Boolean
       Try
          With ExcelReport.Report(7)
             Select Case ExcelReport.ReportFormat
-               Case XlDirection.Vertical
+               Case XlDirection.Column
 
                   ' Or evaluates both sides. Comparing Row with an empty string also matches
                   ' Nothing in Visual Basic.

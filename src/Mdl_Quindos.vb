@@ -27,8 +27,8 @@ Module Mdl_Quindos
                                                                                                            Return Not String.IsNullOrWhiteSpace(t)
                                                                                                        End Function).Distinct.ToList
                 ListIndex += 1
-                myDimensions.Add(New Characteristics)
-                myDimensions.Item(ListIndex) = New Characteristics With {
+                AllDimensions.Add(New CharacteristicsList)
+                AllDimensions(ListIndex) = New CharacteristicsList With {
                     .DFileName = Quindos_File
                 }
                 qdsTrace = New List(Of ClsTrace)
@@ -46,7 +46,7 @@ Module Mdl_Quindos
                             ' here.
                             If s_t.Count > 5 Then
                                 DimIndex += 1
-                                Dim myitem As New ClsCharacteristics
+                                Dim myitem As New Characteristic
                                 With myitem
                                     Dim s_ID As String = SLines(i).Split(sepDim)(0)
                                     ' "12.X" gives ID "12" and AxLetter "X". Without a dot, the ID
@@ -81,7 +81,7 @@ Module Mdl_Quindos
                                     .MIN = .NOM + .LTOL
                                     .MAX = .NOM + .UTOL
                                 End With
-                                With myDimensions.Item(ListIndex).ca
+                                With AllDimensions(ListIndex).Characteristics
                                     .Add(myitem)
                                     If DimIndex = 0 Then
                                         Dim_ItemCounter = 1
@@ -127,7 +127,7 @@ Module Mdl_Quindos
     End Function
     Private Sub CharacteristicsHeader(s_Fld As String, s_Value As String, s_Descr As String)
         Try
-            With myDimensions.Item(ListIndex)
+            With AllDimensions(ListIndex)
                 Select Case s_Fld
                     Case "f"
                         SystemDate = s_Value
@@ -142,7 +142,7 @@ Module Mdl_Quindos
                     Case "a", "c", "d", "e", "j", "k", "m", "B", "E", "F", "G", "J", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "T"
                 End Select
                 ' Every header field becomes a trace, including those also stored on the part.
-                qdsTrace.Add(New ClsTrace With {.Name_ = "$" + s_Fld, .Value_ = s_Value, .Descr_ = s_Descr})
+                qdsTrace.Add(New ClsTrace With {.Name = "$" + s_Fld, .Value = s_Value, .Descr = s_Descr})
             End With
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)

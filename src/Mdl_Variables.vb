@@ -9,7 +9,7 @@ Imports System.Reflection
 ''' Program-wide state shared across the application. Every field is public, so any module can
 ''' reassign it.
 ''' </summary>
-Module Mdl_Variables
+Module Mdl_Declarations
 
     Public WorkingPath As String
     Public LicenseValid As Boolean
@@ -62,7 +62,10 @@ Module Mdl_Variables
 
     Public SettingsRowsSize As List(Of Integer)
 
-    Public myDimensions As BindingList(Of Characteristics)
+    Public AllDimensions As BindingList(Of CharacteristicsList)
+    Public UsedDimensions As List(Of CharacteristicsList)
+    Public UsedCharList As List(Of Characteristic)
+    Public FileTraces As List(Of List(Of ClsTrace))
 
     Public Data As List(Of String)
 
@@ -99,6 +102,29 @@ Module Mdl_Variables
 
     '------------------------------------------------------------------------------
 
+
+    Public PcdTraces As BindingList(Of ClsTrace)
+    Public PcdAssignments As BindingList(Of ClsAssignment)
+    Public PcdDimPar As PCDMIS
+    Public PosReporting As ClsPosReporting
+
+    '------------------------------------------------------------------------------
+
+    Public AppStartParameter As ClsStartParameter
+
+    ''' <summary>
+    ''' The interface languages, in the order of the language box; My.Settings.UILanguage is the
+    ''' index of the one in use.
+    ''' </summary>
+    Public Cultures As New List(Of String) From {"en-US", "de-DE", "fr-FR", "it-IT", "es-ES"}
+    Public UICultureName As String = "en-US"
+    Public OSCulture As Globalization.CultureInfo
+
+    Public IsBeta As Boolean
+    Public HideApp As Boolean
+    Public PcdFontInstalled As Boolean
+    Public LicFileName As String
+    Public LogFileName As String
 
     Public LicenseInfo As LicenseInfos
 
