@@ -40,7 +40,7 @@ Partial Public Class FormFirst
             ' parameters into AppSettings.
             AppSettings = GetAppSettings(SettingsFile)
 
-            AppInformations = AllLicenseInformations()
+            AppInformations = AllLicenseInformations(New Engine_PCDLRN.License.MSGBoxComments_ApplicationInformations)
 
             ' LicenseValid gates both CalculateStartArgs and LoadStartArgs; with an invalid
             ' licence no parameter is applied and nothing runs automatically.
@@ -622,7 +622,7 @@ Partial Public Class FormFirst
     ''' </summary>
     Private Sub PictureBox_MouseMove(sender As Object, e As MouseEventArgs)
         Dim pb As PictureBox = TryCast(sender, PictureBox)
-        pb.BackColor = ChangeColor(SplitContBase.Panel1.BackColor)
+        pb.BackColor = ChangeColor(SplitContBase.Panel1.BackColor, 0.7)
     End Sub
 
     ''' <summary>

@@ -256,7 +256,7 @@ Partial Public Class FormFirst
                 PbImportQuindos.Visible = .Qds?.Licensed
                 If .Pcd?.Installed Then
                     'Enable/Disable the pbPcdOnline control
-                    If .Pcd?.Licensed OrElse Not .Pcd?.Licensed.HasValue Then
+                    If .Pcd?.Licensed OrElse Not (.Pcd?.Licensed).HasValue Then
                         ' The privilege check runs only while the measuring software is running
                         ' and its licence state is known. For example, if it is installed and
                         ' licensed but not running, samePrivileges stays False and both PCD

@@ -560,7 +560,7 @@ Partial Public Class FormFirst
 
                     ' The key of the measurement date item is read in the invariant culture so it
                     ' compares equal to the data source keys.
-                    Dim item3 = My.Resources.ResourceManager.GetString("CbXlOutputFileNameItem3", CultureInfo.InvariantCulture)
+                    Dim item3 = My.Resources.ResourceManager.GetString("CbXlOutputFileNameItem3", Globalization.CultureInfo.InvariantCulture)
 
                     ' Empty name parts are dropped before the example is built.
                     Dim items As List(Of String) = ExcelReport.OutputFile.Name.Where(Function(x) Not String.IsNullOrEmpty(x)).ToList()

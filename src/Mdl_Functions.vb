@@ -1325,9 +1325,9 @@ Module Mdl_Functions
          tssl.Text = sLine
 
          Dim frm As Form = CType(tssl.GetCurrentParent.Parent, Form)
-         ' Searches the whole form recursively for PboxOpenFolder; forms without it skip the
+         ' Searches the whole form recursively for PbOpenFolder; forms without it skip the
          ' picture box logic.
-         Dim pboxOpenFolder As PictureBox = If(frm?.Controls.Find("PboxOpenFolder", True).FirstOrDefault(), Nothing)
+         Dim pboxOpenFolder As PictureBox = If(frm?.Controls.Find("PbOpenFolder", True).FirstOrDefault(), Nothing)
 
          Select Case isError
             Case True
@@ -1609,9 +1609,9 @@ Module Mdl_Functions
    Function CheckLicense() As Boolean
 
       Try
-         Dim lic As New License
+         Dim lic As New Engine_PCDLRN.License
 
-         LicenseInfo = New License.LicenseInfos
+         LicenseInfo = New Engine_PCDLRN.License.LicenseInfos
          LicenseInfo = lic.ReadLicenseOrLicenseRequestFile(AppInformations)
 
          If Not LicenseInfo.Valid Is Nothing Then

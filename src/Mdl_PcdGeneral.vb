@@ -33,7 +33,7 @@ Module Mdl_PcdGeneral
 
                 ' The application counts as installed when at least one registered PCDLRN version
                 ' is found; any exception during the lookup also yields False.
-                Dim versions = New Engine_PCDLRN.CSWZ.Automation.RegisteredPcdlrnVersions
+                Dim versions As Garrolor.Automation.RegisteredPcdlrnVersions = Garrolor.Automation.RegisteredPcdlrnVersions.CreateRegisteredPcdlrnVersions()
                 Return versions.RegisterdVersions.Count > 0
 
             End If

@@ -261,7 +261,7 @@ _XLOPENED:
             ' End(xlDown) from A1 stops at the last filled cell of the first unbroken block in
             ' column A, so a blank row ends the list early. With only the header filled, it runs
             ' to the bottom of the sheet and the count test reports a change.
-            Dim lastRow As Integer = XlSheet("A1").End(XlDirection.xlDown).Row
+            Dim lastRow As Integer = XlSheet("A1").End(Microsoft.Office.Interop.Excel.XlDirection.xlDown).Row
             ' Row 1 is the header, so 12 characteristics need lastRow to be 13; any other count is
             ' treated as a change.
             If (idChars.Count <> (lastRow - CustInt1)) Then Return True

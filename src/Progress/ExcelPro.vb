@@ -404,7 +404,7 @@ Public Class ExcelPro
 
                 list = searchStr.Split(",").ToList
 
-                For Each Str In list
+                For Each Str As String In list
                     If Str.Contains("-") Then
                         Dim num1 As String = Str.Substring(0, Str.IndexOf("-"))
                         Dim num2 As String = Str.Substring(Str.IndexOf("-") + 1)
@@ -483,7 +483,7 @@ Public Class ExcelPro
 
                 list = search.Split(",").ToList
 
-                For Each Str In list
+                For Each Str As String In list
                     If Str.Contains("-") Then
                         Dim num1, num2 As Integer
                         Dim StrN1 As String = Str.Substring(0, Str.IndexOf("-"))

@@ -8,6 +8,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub MainFormIsFormFirst()
+        EnsureWorkingPath()
         Dim app As New VelviLin.My.MyApplication()
         GetType(VelviLin.My.MyApplication).GetMethod("OnCreateMainForm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app, Nothing)
         Dim mainForm = GetType(Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase).GetProperty("MainForm", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(app)
