@@ -18,7 +18,13 @@ Module Mdl_PcdGeneral
     Public Function WindowPcd() As Integer
         ' Passing Nothing as the window title matches on the class name alone, so any instance
         ' window counts and a result above 0 means it is open.
-        Return FindWindow("WilcoxAssociatesIncPC-DMISWndClass", Nothing)
+        Try
+            Return FindWindow("WilcoxAssociatesIncPC-DMISWndClass", Nothing)
+        Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+            ' Where there is no user32 (Mono on Linux), a running PCDLRN process stands for its
+            ' window.
+            Return Process.GetProcessesByName("PCDLRN").Length
+        End Try
     End Function
 
 
