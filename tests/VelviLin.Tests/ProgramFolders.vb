@@ -1,12 +1,46 @@
+Imports System.ComponentModel
+Imports VelviLin
+
+' The program keeps its state in module-wide globals, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The folder the program keeps its settings in must exist before FormFirst is made (its
 ''' constructor ends the process when it can't create it, which it can only do on a Windows
-''' drive). The tests make it where the program looks for it, as an installer would.
+''' drive). The tests make it where the program looks for it, as an installer would, and start
+''' each test from the state the program sets up at its start.
 ''' </summary>
 Module ProgramFolders
     Public Function EnsureWorkingPath() As String
         Dim version = FileVersionInfo.GetVersionInfo(System.Windows.Forms.Application.ExecutablePath).ProductVersion
         Dim folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "Fabrikam\LanreFen Universal Converter", version)
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ''' <summary>
+    ''' The globals as FormFirst's constructor and Load leave them, with the default settings and
+    ''' no start parameters.
+    ''' </summary>
+    Public Sub ResetProgramState()
+        WorkingPath = EnsureWorkingPath()
+        SettingsFile = Path.Combine(WorkingPath, "Settings_VelviLin.json")
+        AppStartParameter = New ClsStartParameter
+        AppSettings = JsonHandling.GetAppSettings(SettingsFile, True)
+        AsciiReport = New AsciiDesign With {.ConfigType = ConfigType.ASCII}
+        ExcelReport = New ExcelDesign With {.ConfigType = ConfigType.EXCEL}
+        AllDimensions = New BindingList(Of CharacteristicsList)
+        UsedDimensions = AllDimensions.ToList
+        ListIndex = -1
+        FileTraces = New List(Of List(Of ClsTrace))
+        UICultureName = "en-US"
+    End Sub
+
+    ''' <summary>
+    ''' A new empty folder for a test's files.
+    ''' </summary>
+    Public Function NewTempFolder() As String
+        Dim folder = Path.Combine(Path.GetTempPath(), "VelviLinTests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Return folder
     End Function
