@@ -9,7 +9,7 @@ Module Mdl_PcdGeneral
     ''' Returns the handle of the first top-level window whose class name matches, or 0 when no such
     ''' window exists.
     ''' </summary>
-    Private Declare Auto Function FindWindow Lib "user32.dll" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
+    Private Declare Auto Function FindWindow Lib "user32.dll" (ByVal lpClassName As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPTStr)> ByVal lpWindowName As String) As Integer
 
     ''' <summary>
     '''     >>> PCDMIS als Hauptfenster angezeigt ? <<<
@@ -18,13 +18,7 @@ Module Mdl_PcdGeneral
     Public Function WindowPcd() As Integer
         ' Passing Nothing as the window title matches on the class name alone, so any instance
         ' window counts and a result above 0 means it is open.
-        Try
-            Return FindWindow("WilcoxAssociatesIncPC-DMISWndClass", Nothing)
-        Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
-            ' Where there is no user32 (Mono on Linux), a running PCDLRN process stands for its
-            ' window.
-            Return Process.GetProcessesByName("PCDLRN").Length
-        End Try
+        Return FindWindow("WilcoxAssociatesIncPC-DMISWndClass", Nothing)
     End Function
 
 

@@ -16,19 +16,8 @@ Namespace Progress
         ''' Returns an HRESULT, which is zero on success; the call fails once the process's
         ''' awareness has already been set.
         ''' </summary>
-        <DllImportAttribute("shcore.dll", EntryPoint:="SetProcessDpiAwareness")>
-        Private Shared Function ShcoreSetProcessDpiAwareness(ByVal value As Process_DPI_Awareness) As Integer
-        End Function
-
-        ''' <summary>
-        ''' Where there is no shcore (Mono on Linux), nothing is set and E_FAIL is returned.
-        ''' </summary>
+        <DllImportAttribute("shcore.dll")>
         Public Shared Function SetProcessDpiAwareness(ByVal value As Process_DPI_Awareness) As Integer
-            Try
-                Return ShcoreSetProcessDpiAwareness(value)
-            Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
-                Return &H80004005
-            End Try
         End Function
 
     End Class
