@@ -14,10 +14,10 @@ Namespace PCDLRN
         Private ReadOnly owner As PartProgram
         Private ReadOnly runs As List(Of Command)
 
-        Friend Sub New(program As PartProgram, type As OBTYPE, values As Dictionary(Of String, List(Of String)), instances As List(Of Command))
+        Friend Sub New(program As PartProgram, commandType As OBTYPE, lineFields As Dictionary(Of String, List(Of String)), instances As List(Of Command))
             owner = program
-            Me.Type = type
-            fields = values
+            Type = commandType
+            fields = lineFields
             runs = instances
             runs.Add(Me)
         End Sub
