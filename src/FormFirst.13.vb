@@ -567,7 +567,7 @@ Partial Public Class FormFirst
                     ' The columns are generated from Characteristic property names and located by
                     ' those names. A missing name returns Nothing, and reading .Index then throws
                     ' into the Catch below.
-                    Dim cCounter As Integer = .Columns("Counter").Index
+                    Dim cCounter As Integer = .Columns("DimNumber").Index
                     Dim cQuantity As Integer = .Columns("Quantity").Index
                     Dim cSelected As Integer = .Columns("Selected").Index
                     Dim cSymbol As Integer = .Columns("SymbolShort").Index

@@ -1069,14 +1069,14 @@ Module Mdl_Functions
 
    ''' <summary>
    ''' Returns True only when the directory exists after the call, creating it if needed. Only paths
-   ''' containing the drive separator :\ are considered, so relative or UNC paths, empty strings and
-   ''' Nothing give False. Doubled backslashes are collapsed first, so D:\\Out becomes D:\Out.
+   ''' containing the drive separator :\ or, on Unix, starting with / are considered, so relative or
+   ''' UNC paths, empty strings and Nothing give False. Doubled backslashes are collapsed first, so D:\\Out becomes D:\Out.
    ''' </summary>
    Public Function CanCreatePath(ByVal sPath As String) As Boolean
       'Überprüfung ob Pfad existiert
       Try
          If Not String.IsNullOrEmpty(sPath) Then
-            If sPath.Contains(":\") Then
+            If sPath.Contains(":\") OrElse sPath.StartsWith("/") Then
                sPath = sPath.Replace("\\", "\")
                If Not Directory.Exists(sPath) Then Directory.CreateDirectory(sPath)
                Return Directory.Exists(sPath)

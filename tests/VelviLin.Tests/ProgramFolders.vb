@@ -27,8 +27,8 @@ Module ProgramFolders
         SettingsFile = Path.Combine(WorkingPath, "Settings_VelviLin.json")
         AppStartParameter = New ClsStartParameter
         AppSettings = JsonHandling.GetAppSettings(SettingsFile, True)
-        AsciiReport = New AsciiDesign With {.ConfigType = ConfigType.ASCII}
-        ExcelReport = New ExcelDesign With {.ConfigType = ConfigType.EXCEL}
+        AsciiReport = Nothing
+        ExcelReport = Nothing
         AllDimensions = New BindingList(Of CharacteristicsList)
         UsedDimensions = AllDimensions.ToList
         ListIndex = -1
