@@ -349,6 +349,8 @@ Module Mdl_Qdas
                 If AppSettings.Advanced.ShowProgress Then UpdateProgressBar(s_St, SLines.Count - 1)
             Next
 
+            ' A .dfd's records are handed on once, with those of its .dfx, after the second pass.
+            If oriExten = ".dfd" AndAlso Not IsDfx Then Return AllDimensions IsNot Nothing
             '   Add the last series
             dfxList.Add(dfxTrace)
             '   Add file traces to collection: StartListe traces + SerieListe traces
