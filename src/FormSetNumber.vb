@@ -171,7 +171,7 @@ Public Class FormSetNumber
                                     Case Else
                                         ' DialogResult None keeps the dialog open, and SelectAll
                                         ' lets the next keystroke replace the entry.
-                                        LblMsg.Text = original.Replace("{0}", .NewNum).Replace("{1}", MeasNumber.NewNum)
+                                        LblMsg.Text = original.Replace("{0}", .NewNum).Replace("{1}", .CurNum)
                                         DialogResult = DialogResult.None
                                         ' Focus on TEXTBOX
                                         TbMeasNumber.SelectAll()
@@ -199,7 +199,7 @@ Public Class FormSetNumber
                                     Case True
                                         DialogResult = DialogResult.OK
                                     Case Else
-                                        LblMsg.Text = original.Replace("{0}", .NewNum).Replace("{1}", MeasNumber.NewNum)
+                                        LblMsg.Text = original.Replace("{0}", .NewNum).Replace("{1}", .CurNum)
                                         DialogResult = DialogResult.None
                                         ' Focus on TEXTBOX
                                         TbMeasNumber.SelectAll()

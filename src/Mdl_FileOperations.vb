@@ -543,10 +543,11 @@ Module Mdl_FileOperations
             If xxlOutput Is Nothing Then Return New Dictionary(Of String, String) From {{fileName, fileName}}
             ' When several of these characters occur, the one listed first in the array is used,
             ' not the one that comes first in the text. For "a|b/c", '/' is chosen, giving the
-            ' template "a|b" and the target "c".
-            Dim invalidChars As Char() = {
+            ' template "a|b" and the target "c". Where "/" separates folders (Mono), it is no
+            ' separator here, or every full path would be split.
+            Dim invalidChars As Char() = (New Char() {
                     "/"c, "|"c, "?"c, "*"c
-                }
+                }).Where(Function(x) x <> Path.DirectorySeparatorChar).ToArray
             If String.IsNullOrEmpty(fileName) Then Return New Dictionary(Of String, String) From {{fileName, fileName}}
 
             Dim containsChar As Char = invalidChars.FirstOrDefault(Function(x) fileName.Contains(x))

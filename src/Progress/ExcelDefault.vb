@@ -339,9 +339,11 @@ Public Class ExcelDefault
             Dim sheet As Integer = 0
 
             For Each sht As Worksheet In wb.Worksheets
-                ' Splits on underscores and dots, so "name_3.2" gives three tokens. A name with
-                ' extra underscores or dots gives more tokens and is skipped by the Count check.
-                reportTokens = sht.Name.Split("_"c, "."c).ToList
+                ' Splits on underscores and dots, so "name_3.2" gives three tokens; the report name
+                ' is taken off whole first, as it may hold underscores itself ("Excel_Report_3.2").
+                ' A name with extra underscores or dots gives more tokens and is skipped by the
+                ' Count check.
+                reportTokens = If(sht.Name.StartsWith($"{rep}_"), (New String() {rep}).Concat(sht.Name.Substring(rep.Length + 1).Split("."c)).ToList, sht.Name.Split("_"c, "."c).ToList)
                 ' Like treats the localized report name as the pattern, so any wildcard characters
                 ' in it match by pattern rules.
                 If reportTokens(0) Like rep AndAlso reportTokens.Count = 3 Then

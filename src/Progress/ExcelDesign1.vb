@@ -313,12 +313,12 @@ Public Class ExcelDesign1
                 selection?.SetValueAsText($"{outputChars(0).StrDate} {outputChars(0).StrTime}")
             Else
                 x = report(5)                      ' Write Date
-                selection = XL.Sheet.Cells(x.Cells(0).Row, col0)
+                selection = If(x.Cells Is Nothing, Nothing, XL.Sheet.Cells(x.Cells(0).Row, col0))
                 ' Date and time go into the rows of report(5) and report(6), both in the block's
-                ' first column.
+                ' first column; a design without them leaves them out.
                 If selection IsNot Nothing Then XL.WriteDateTime(selection, outputChars(0).StrDate, Nothing)
                 x = report(6)                      ' Write Time
-                selection = XL.Sheet.Cells(x.Cells(0).Row, col0)
+                selection = If(x.Cells Is Nothing, Nothing, XL.Sheet.Cells(x.Cells(0).Row, col0))
                 If selection IsNot Nothing Then XL.WriteDateTime(selection, outputChars(0).StrTime, Nothing)
             End If
             ' Part name, amendment and number come from AllDimensions(ListIndex) and are placed at
