@@ -82,10 +82,10 @@ Public Class CharacteristicsList
     Public Property Characteristics As New System.ComponentModel.BindingList(Of Characteristic)
 
     ' Extracted directly from QDS file
-    Public DFileName As String = ""
-    Public DPartDescript As String = ""
-    Public DPartAmendment As String = ""
-    Public DPartNumber As String = ""
+    Public Property DFileName As String = ""
+    Public Property DPartDescript As String = ""
+    Public Property DPartAmendment As String = ""
+    Public Property DPartNumber As String = ""
 
     ' Extracted from Non-QDS file
     Public DatumList As New Dictionary(Of String, String)
