@@ -544,9 +544,10 @@ Module Mdl_FileOperations
             ' When several of these characters occur, the one listed first in the array is used,
             ' not the one that comes first in the text. For "a|b/c", '/' is chosen, giving the
             ' template "a|b" and the target "c".
+            ' Where "/" separates folders (Mono on Linux), it can't also separate the pair.
             Dim invalidChars As Char() = {
                     "/"c, "|"c, "?"c, "*"c
-                }
+                }.Where(Function(c) c <> Path.DirectorySeparatorChar).ToArray
             If String.IsNullOrEmpty(fileName) Then Return New Dictionary(Of String, String) From {{fileName, fileName}}
 
             Dim containsChar As Char = invalidChars.FirstOrDefault(Function(x) fileName.Contains(x))

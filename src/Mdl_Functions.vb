@@ -1071,12 +1071,13 @@ Module Mdl_Functions
    ''' Returns True only when the directory exists after the call, creating it if needed. Only paths
    ''' containing the drive separator :\ are considered, so relative or UNC paths, empty strings and
    ''' Nothing give False. Doubled backslashes are collapsed first, so D:\\Out becomes D:\Out.
+   ''' Where paths have no drives (Mono on Linux), a rooted path such as /data/out counts instead.
    ''' </summary>
    Public Function CanCreatePath(ByVal sPath As String) As Boolean
       'Überprüfung ob Pfad existiert
       Try
          If Not String.IsNullOrEmpty(sPath) Then
-            If sPath.Contains(":\") Then
+            If sPath.Contains(":\") OrElse (Path.VolumeSeparatorChar = "/"c AndAlso Path.IsPathRooted(sPath)) Then
                sPath = sPath.Replace("\\", "\")
                If Not Directory.Exists(sPath) Then Directory.CreateDirectory(sPath)
                Return Directory.Exists(sPath)
