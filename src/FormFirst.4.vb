@@ -172,9 +172,9 @@ Partial Public Class FormFirst
                                     excelJsonFileName = Nothing
                                 End If
                             Else
-                                startParameter.ExcelConfig = excelJsonFileName
                                 ExcelReport = New ExcelDesign
                             End If
+                            startParameter.ExcelConfig = excelJsonFileName
 
                             ' The JSON path is recorded only when that file really exists on disk.
                             If excelJsonFileName IsNot Nothing AndAlso
@@ -190,8 +190,8 @@ Partial Public Class FormFirst
                     If ExcelReport Is Nothing Then ExcelReport = New ExcelDesign
 
                     ' Whatever the branches above produced, the design is reloaded from
-                    ' ExcelConfig. After the redirect this is the .json path; when no sibling
-                    ' .json existed it is still the .cfg path.
+                    ' ExcelConfig. For a .cfg this is now its .json, found or converted, or Nothing
+                    ' when the conversion gave nothing.
                     ExcelReport = GetExcelReport(startParameter.ExcelConfig)
 
                     If startParameter.Filter <> FilterType.Null Then ExcelReport.FeatureFilter = startParameter.Filter
@@ -218,13 +218,12 @@ Partial Public Class FormFirst
             'Output Path
             If startParameter.OutputPath IsNot Nothing Then
                 ' Quotes are stripped from the path, and it is applied only when CanCreatePath
-                ' accepts it. The ASCII branch expects AsciiReport to be set; the Excel branch
-                ' also checks that OutputFile exists.
+                ' accepts it, to a design that is loaded already and has an OutputFile.
                 startParameter.OutputPath = startParameter.OutputPath.Replace("""", "")
                 If CanCreatePath(startParameter.OutputPath) Then
                     Select Case startParameter.Export
                         Case ExportType.ASCII
-                            AsciiReport.OutputFile.Path = startParameter.OutputPath
+                            If AsciiReport?.OutputFile IsNot Nothing Then AsciiReport.OutputFile.Path = startParameter.OutputPath
                         Case ExportType.EXCEL
                             If ExcelReport?.OutputFile IsNot Nothing Then
                                 ExcelReport.OutputFile.Path = startParameter.OutputPath

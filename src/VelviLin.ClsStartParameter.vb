@@ -214,10 +214,10 @@ Public Class ClsStartParameter
   Private Function OldParameters(p As String()) As ClsStartParameter
     Dim sp As New ClsStartParameter
     Try
-      ' Arguments are positional: p(1) is the mode switch, p(2) the Excel file, p(3) the config,
-      ' p(4) the result option, then the second file and filter. Too few arguments throw an index
-      ' error, and the catch returns defaults.
-      Select Case p(1).ToUpper
+      ' Arguments are positional: p(0) is the mode switch, p(1) the Excel file, p(2) the config,
+      ' p(3) the result option, then the second file and filter. Without the Excel file and config
+      ' the export is ASCII.
+      Select Case p(0).ToUpper
         Case "/A"
           sp.AutoExit = True
           sp.Import = ImportType.PCD
@@ -234,12 +234,12 @@ Public Class ClsStartParameter
           sp.Import = ImportType.QDAS
       End Select
 
-      If p(2) IsNot Nothing AndAlso p(3) IsNot Nothing Then
+      If p.Length > 2 AndAlso p(1) IsNot Nothing AndAlso p(2) IsNot Nothing Then
         sp.Export = ExportType.EXCEL
         ' Text after the first slash is kept, so /C:\r.xlsx gives C:\r.xlsx; with no slash,
         ' IndexOf returns -1 and the whole argument is kept.
-        sp.ExcelFile = p(2).Substring(p(2).IndexOf("/") + 1)
-        Dim sCfg As String = p(3).Substring(p(3).IndexOf("/") + 1)
+        sp.ExcelFile = p(1).Substring(p(1).IndexOf("/") + 1)
+        Dim sCfg As String = p(2).Substring(p(2).IndexOf("/") + 1)
         ' A .cfg file is converted to a .json file of the same name unless that file exists, and
         ' the .json path is used. A .json path is used only if it exists, and other extensions
         ' leave ExcelConfig unset.
@@ -255,31 +255,31 @@ Public Class ClsStartParameter
         sp.Export = ExportType.ASCII
       End If
 
-      If p.Length > 4 AndAlso p(4) IsNot Nothing Then
+      If p.Length > 3 AndAlso p(3) IsNot Nothing Then
 
-        ' haz is the index of the filter argument: 5 normally, 6 for ALO because p(5) holds the
+        ' haz is the index of the filter argument: 4 normally, 5 for ALO because p(4) holds the
         ' second Excel file.
         Dim haz As Integer = 0
-        Select Case p(4).Substring(p(4).IndexOf("/") + 1).ToUpper
+        Select Case p(3).Substring(p(3).IndexOf("/") + 1).ToUpper
 
           Case "ALL"
-            haz = 5
+            haz = 4
 
           Case "ALO"
-            haz = 6
+            haz = 5
             sp.SecondResultType = "OOT,CRIT"
-            If Not String.IsNullOrEmpty(p(5)) AndAlso File.Exists(p(5)) Then
-              sp.SecondExcelFile = p(5)
+            If p.Length > 4 AndAlso Not String.IsNullOrEmpty(p(4)) AndAlso File.Exists(p(4)) Then
+              sp.SecondExcelFile = p(4)
             End If
 
           Case "OOT"
-            haz = 5
+            haz = 4
             sp.ResultType = "OOT"
           Case Else
-            haz = 5
+            haz = 4
         End Select
         ' BOTH applies once a result option is present and is replaced only when the filter
-        ' argument exists; e.g. seven arguments with ALO read p(6), where /3 gives STAT.
+        ' argument exists; e.g. six arguments with ALO read p(5), where /3 gives STAT.
         sp.Filter = FilterType.BOTH
         If haz > 0 AndAlso p.Length > haz Then
           ' Split takes the text after the first slash, so an argument without one throws and the
