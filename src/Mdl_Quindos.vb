@@ -81,6 +81,9 @@ Module Mdl_Quindos
                                     .MIN = .NOM + .LTOL
                                     .MAX = .NOM + .UTOL
                                 End With
+                                ' The result class and the selection, as the other readers set them.
+                                myitem.Quantity = GetQuantity(myitem)
+                                myitem.Selected = myitem.IsSelected
                                 With AllDimensions(ListIndex).Characteristics
                                     .Add(myitem)
                                     If DimIndex = 0 Then
