@@ -64,6 +64,7 @@ Public Class StartTests
             AppSettings.Import = ImportType.QDAS
             GetType(FormFirst).GetMethod("ImportData", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {New String() {dfq}})
             Application.DoEvents()
+            GetType(FormFirst).GetMethod("TbSearch_KeyPress", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {form.TbSearch, New KeyPressEventArgs("7"c)})
             form.TbSearch.Text = "L7"
             form.SearchCharacteristic()
             Dim selected = form.DgvCharacteristics.SelectedRows.Cast(Of DataGridViewRow).Single()
