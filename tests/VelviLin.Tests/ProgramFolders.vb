@@ -25,6 +25,7 @@ Module ProgramFolders
     Public Sub ResetProgramState()
         WorkingPath = EnsureWorkingPath()
         SettingsFile = Path.Combine(WorkingPath, "Settings_VelviLin.json")
+        File.Delete(SettingsFile)
         AppStartParameter = New ClsStartParameter
         AppSettings = JsonHandling.GetAppSettings(SettingsFile, True)
         AsciiReport = Nothing

@@ -9,10 +9,14 @@ Public Class ResourceTests
     <Fact>
     Public Sub LangStringGivesTheTextOfAKey()
         ResetProgramState()
-        ChangeLanguage(1)
-        Assert.Equal("Normal", LangString("CbExcelDesignType0"))
-        Assert.Equal("User def.", LangString("CbExcelDesignType1", True))
-        Assert.Null(LangString("NoSuchKey"))
+        Try
+            ChangeLanguage(1)
+            Assert.Equal("Normal", LangString("CbExcelDesignType0"))
+            Assert.Equal("User def.", LangString("CbExcelDesignType1", True))
+            Assert.Null(LangString("NoSuchKey"))
+        Finally
+            ChangeLanguage(0)
+        End Try
     End Sub
 
     <Fact>

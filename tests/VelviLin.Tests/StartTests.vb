@@ -45,6 +45,7 @@ Public Class StartTests
         settings.Reload()
         Assert.Equal(folder, settings.LastPathQdas)
         Assert.True(settings.CollapsExcelMenu)
+        settings.Reset()
     End Sub
 
     <Fact>
