@@ -76,10 +76,9 @@ Public Class General
     Public Property QuantityIndex As Integer = 0
     Public Property AlwaysAllCharacteristics As Boolean = True
     ''' <summary>
-    ''' AppWindow is excluded from the JSON written for General, so window size and position
-    ''' travel only through code that sets it.
+    ''' The window's size and position, written with General when the program closes and read at
+    ''' the next start.
     ''' </summary>
-    <Newtonsoft.Json.JsonIgnore>
     Public Property AppWindow As Window
 
     Public Sub New()

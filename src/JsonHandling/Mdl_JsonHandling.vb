@@ -13,8 +13,8 @@ Namespace JsonHandling
         ''' Reads the application settings (layout Root{VelviLin}) from settingsFile. A file in the
         ''' old flat layout (General, ASCII, ExcelReportSetup) is converted by the SettingsConverter.
         ''' With defaultSettings True, or when the file is missing or unreadable, the defaults are
-        ''' returned. Sections missing from the file get their defaults, and the window, which the
-        ''' file does not hold, is placed on the screen with the index screen.
+        ''' returned. Sections missing from the file get their defaults, and a window the file does
+        ''' not hold is placed on the screen with the index screen.
         ''' </summary>
         Public Function GetAppSettings(settingsFile As String, Optional defaultSettings As Boolean = False, Optional screen As Integer = 0) As ApplicationSettings
             Dim settings As ApplicationSettings = Nothing
