@@ -1,4 +1,13 @@
 Public Class Characteristic
+    ''' <summary>
+    ''' The "#" column of the characteristics grid, which is made from these properties: the
+    ''' characteristic's number in its part.
+    ''' </summary>
+    Public ReadOnly Property Counter As Integer
+        Get
+            Return DimNumber
+        End Get
+    End Property
     Public Property ID As String
     Public Property DisplayID As String
     Public Property FullID As String
@@ -81,11 +90,12 @@ Public Class CharacteristicsList
     ''' </summary>
     Public Property Characteristics As New System.ComponentModel.BindingList(Of Characteristic)
 
-    ' Extracted directly from QDS file
-    Public DFileName As String = ""
-    Public DPartDescript As String = ""
-    Public DPartAmendment As String = ""
-    Public DPartNumber As String = ""
+    ' Extracted directly from QDS file; properties, as the Home page binds its file box and part
+    ' header boxes to them.
+    Public Property DFileName As String = ""
+    Public Property DPartDescript As String = ""
+    Public Property DPartAmendment As String = ""
+    Public Property DPartNumber As String = ""
 
     ' Extracted from Non-QDS file
     Public DatumList As New Dictionary(Of String, String)

@@ -123,9 +123,8 @@ Partial Public Class FormFirst
                 }
                 If openFileDialog.ShowDialog() = DialogResult.OK Then
                     ShowPage(SplitContHome)
-                    ' A single empty CharacteristicsList is used instead of an empty list. With
-                    ' ListIndex at -1, SetPartHeaderSource falls back to theList(0), so it needs
-                    ' at least one element to bind the header boxes to.
+                    ' A single empty CharacteristicsList is used instead of an empty list, so the
+                    ' header boxes SetPartHeaderSource binds show an empty part.
                     AllDimensions = New BindingList(Of CharacteristicsList) From {New CharacteristicsList()}
                     ListIndex = -1
                     ResetAllPcDmisLists()
@@ -373,18 +372,14 @@ Partial Public Class FormFirst
 
     ''' <summary>
     ''' Callers always pass at least one part: OpenFile passes its placeholder and ImportData passes
-    ''' a non-empty list. An empty list would throw at theList(0), and the error would be reported
-    ''' by the Catch.
+    ''' a non-empty list. The header boxes show the current part of theList, which
+    ''' CbFileName_SelectedIndexChanged moves to the chosen file.
     ''' </summary>
     Private Sub SetPartHeaderSource(theList As List(Of CharacteristicsList))
 
         Try
             Dim filenames As New List(Of String)(theList.Select(Function(x) x.DFileName).ToList)
 
-
-            ' A ListIndex outside the list, including the -1 set before every import, binds the
-            ' header boxes to the first part.
-            Dim curPart As CharacteristicsList = If(ListIndex > -1 AndAlso ListIndex < theList.Count, theList(ListIndex), theList(0))
 
             With CbFileName
                 .DataBindings.Clear()
@@ -397,17 +392,17 @@ Partial Public Class FormFirst
 
             With TbPartDescription
                 .DataBindings.Clear()
-                .DataBindings.Add("Text", curPart, "DPartDescript", True, DataSourceUpdateMode.OnPropertyChanged)
+                .DataBindings.Add("Text", theList, "DPartDescript", True, DataSourceUpdateMode.OnPropertyChanged)
             End With
 
             With TbPartAmendmentStatus
                 .DataBindings.Clear()
-                .DataBindings.Add("Text", curPart, "DPartAmendment", True, DataSourceUpdateMode.OnPropertyChanged)
+                .DataBindings.Add("Text", theList, "DPartAmendment", True, DataSourceUpdateMode.OnPropertyChanged)
             End With
 
             With TbPartNumber
                 .DataBindings.Clear()
-                .DataBindings.Add("Text", curPart, "DPartNumber", True, DataSourceUpdateMode.OnPropertyChanged)
+                .DataBindings.Add("Text", theList, "DPartNumber", True, DataSourceUpdateMode.OnPropertyChanged)
             End With
 
             ShowConfigFile()

@@ -488,7 +488,7 @@ Partial Public Class FormFirst
                                 .Rows.Cast(Of DataGridViewRow)()
                                 From cell As DataGridViewCell In
                                     row.Cells.Cast(Of DataGridViewCell)
-                                Where cell.Value.ToString.ToLower.StartsWith(TbSearch.Text.ToLower)
+                                Where $"{cell.Value}".ToLower.StartsWith(TbSearch.Text.ToLower)
                                 Select row, cell
 
                             Dim results As DataGridViewRow() = query.Select(Function(a) a.row).ToArray

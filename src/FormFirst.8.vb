@@ -187,6 +187,9 @@ Partial Public Class FormFirst
             Dim passing As Boolean = (cbFile.SelectedIndex <> ListIndex)
             ListIndex = cbFile.SelectedIndex
             If ListIndex > -1 Then
+                ' The part header boxes show the current part of the list the file box is bound to.
+                Dim parts As Object = cbFile.DataBindings("SelectedItem")?.DataSource
+                If parts IsNot Nothing Then cbFile.BindingContext(parts).Position = ListIndex
                 cbFile.DropDownStyle = If(cbFile.Items.Count > 1, ComboBoxStyle.DropDown, ComboBoxStyle.Simple)
                 If AllDimensions IsNot Nothing AndAlso AllDimensions.Count > 0 AndAlso (passing OrElse cbFile.Items.Count = 1) Then
                     PrepareData()

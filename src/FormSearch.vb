@@ -8,7 +8,7 @@ Public Class FormSearch
     Sub New()
         ' The UI culture is set before InitializeComponent so the localized resources load in that
         ' language.
-        Thread.CurrentThread.CurrentUICulture = CultureInfo.GetCultureInfo(UICulture)
+        Thread.CurrentThread.CurrentUICulture = CultureInfo.GetCultureInfo(UICultureName)
         InitializeComponent()
     End Sub
 
