@@ -255,7 +255,8 @@ Partial Public Class FormFirst
                     .Margin = New Padding(0),
                     .ShowCheckMargin = False,
                     .ShowImageMargin = False,
-                    .AutoSize = True
+                    .AutoSize = True,
+                    .Tag = pb
                 }
 
                 mn.Items.Add(New ToolStripMenuItem(LangString("RMC_ExportAll")))
@@ -286,7 +287,8 @@ Partial Public Class FormFirst
     Private Sub ExportContextItem(sender As Object, e As EventArgs)
         Try
             Dim itm As ToolStripMenuItem = sender
-            Dim pb As Control = CType(itm.Owner, ContextMenuStrip).SourceControl
+            ' The menu keeps its icon in Tag: Mono's Show(control, x, y) leaves SourceControl empty.
+            Dim pb As Control = CType(itm.Owner.Tag, Control)
 
             If itm.Text.Equals(LangString("RMC_ExportLast")) Then
                 ' Selecting the last entry can raise CbFileName_SelectedIndexChanged before the

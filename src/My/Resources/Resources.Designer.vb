@@ -1975,7 +1975,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized string similar to ASCII File exported..
+        '''  Looks up a localized string similar to ASCII File exported. &lt;{0}&gt;.
         '''</summary>
         Friend ReadOnly Property Status_AsciiFileExported() As String
             Get
@@ -2029,7 +2029,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized string similar to Excel file written: .....
+        '''  Looks up a localized string similar to Excel file written: &lt;{0}&gt;.
         '''</summary>
         Friend ReadOnly Property Status_ExcelFileWritten() As String
             Get
