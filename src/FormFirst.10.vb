@@ -508,11 +508,13 @@ Partial Class FormFirst
     Private Sub GetCollapsing()
         Try
             ' Stores the current height of every settings row, truncated to Integer, for later use
-            ' in collapsing and expanding.
+            ' in collapsing and expanding. A row of a group collapsed when Reset calls this again
+            ' has height 0 and keeps the height stored before.
+            Dim cachedRows As List(Of Integer) = SettingsRowsSize
             SettingsRowsSize = New List(Of Integer)
 
             For i As Integer = 0 To TlpSettings.RowCount - 1
-                SettingsRowsSize.Add(CInt(TlpSettings.RowStyles(i).Height))
+                SettingsRowsSize.Add(If(TlpSettings.RowStyles(i).Height = 0 AndAlso cachedRows?.Count > i, cachedRows(i), CInt(TlpSettings.RowStyles(i).Height)))
             Next
 
             ' A saved collapsed flag shows "⌄" and an expanded section shows "⌃".

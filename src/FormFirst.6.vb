@@ -29,7 +29,7 @@ Partial Public Class FormFirst
                 ' The UI language comes from My.Settings rather than AppSettings and is used
                 ' directly as an index, so it must lie within the range of CbLanguage.Items.
                 CbLanguage.SelectedIndex = My.Settings.UILanguage
-                CbDateFormat.Items.AddRange({"yyyy-MM-dd", "dd.MM.yyyy", "yyyyMMdd", "yyyyMMdd hhmmss", "dd.MM.yyyy hh:mm:ss"})
+                If CbDateFormat.Items.Count = 0 Then CbDateFormat.Items.AddRange({"yyyy-MM-dd", "dd.MM.yyyy", "yyyyMMdd", "yyyyMMdd hhmmss", "dd.MM.yyyy hh:mm:ss"})
                 ' A saved format that is not one of the five presets is appended so that assigning
                 ' Text can display it. For example, a saved "MM/dd/yyyy" becomes a sixth entry.
                 If Not CbDateFormat.Items.Contains(.DateFormat) Then
@@ -149,8 +149,9 @@ Partial Public Class FormFirst
 
                 ' The list is 0 to 7 in order, so SelectedIndex equals the number of decimal
                 ' places. A stored value outside 0 to 7 is out of range and raises an exception,
-                ' which the Catch block handles.
-                CbDecimalPlaces.DataSource = New List(Of Integer) From {0, 1, 2, 3, 4, 5, 6, 7}
+                ' which the Catch block handles. The list is made once: on Reset a new list would
+                ' select 0, which the change handler stores before it is read here.
+                If CbDecimalPlaces.DataSource Is Nothing Then CbDecimalPlaces.DataSource = New List(Of Integer) From {0, 1, 2, 3, 4, 5, 6, 7}
                 CbDecimalPlaces.SelectedIndex = .DecimalPlaces
 
                 With TbActionLimit
