@@ -1,0 +1,268 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports VelviLin
+
+''' <summary>
+''' The jobs of the settings page: its groups, the general, Q-DAS, PC-DMIS and advanced settings,
+''' the batch window, reset, the ASCII and Excel designs and drag and drop. A check box is changed
+''' through its CheckState, as a click changes it.
+''' </summary>
+Public Class SettingsPageTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseMainWindow()
+    End Sub
+
+    Private Shared Function ShowSettingsPage(Optional settingsFolder As String = Nothing) As FormFirst
+        Dim form = ShowMainWindow(settingsFolder)
+        Run(form, "PboxSettings_Click", form.PbSettings, EventArgs.Empty)
+        Return form
+    End Function
+
+    Private Shared Function RowHeight(form As FormFirst, control As Control) As Single
+        Return form.TlpSettings.RowStyles(form.TlpSettings.GetRow(control)).Height
+    End Function
+
+    <Fact>
+    Public Sub GroupButtonCollapsesAndExpandsItsRows()
+        Dim form = ShowSettingsPage()
+        Assert.True(form.SplitContSettings.Visible)
+        Dim height = RowHeight(form, form.CbLanguage)
+
+        Run(form, "BtExpand_Click", form.BtGeneral, EventArgs.Empty)
+        Assert.Equal(0, RowHeight(form, form.CbLanguage))
+        Assert.False(form.CbLanguage.Visible)
+        Assert.True(VelviLin.My.MySettings.Default.CollapsGeneralMenu)
+
+        Run(form, "BtExpand_Click", form.BtGeneral, EventArgs.Empty)
+        Assert.Equal(height, RowHeight(form, form.CbLanguage))
+        Assert.True(form.CbLanguage.Visible)
+        Assert.False(VelviLin.My.MySettings.Default.CollapsGeneralMenu)
+    End Sub
+
+    <Fact>
+    Public Sub ThemeToggleRecoloursThePage()
+        Dim form = ShowSettingsPage()
+        form.TogButTheme.Checked = True
+        Assert.True(AppSettings.General.ThemeLight)
+        Assert.Equal(Color.White.ToArgb, form.SplitContBase.Panel2.BackColor.ToArgb)
+
+        Run(form, "LblThemeDark_Click", form.LblThemeDark, EventArgs.Empty)
+        Assert.False(AppSettings.General.ThemeLight)
+        Assert.Equal(Color.FromArgb(19, 46, 53).ToArgb, form.SplitContBase.Panel2.BackColor.ToArgb)
+    End Sub
+
+    ''' <summary>
+    ''' Choosing a language asks and restarts the program (neither can run here); what the restart
+    ''' relies on is that the start takes the saved language.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedLanguageIsTakenAtTheNextStart()
+        Dim settings = VelviLin.My.MySettings.Default
+        settings.UILanguage = 1
+        settings.Save()
+        Try
+            ShowMainWindow()
+        Finally
+            settings.UILanguage = 0
+            settings.Save()
+        End Try
+        Assert.Equal("de-DE", UICultureName)
+        Assert.Equal("de-DE", Threading.Thread.CurrentThread.CurrentUICulture.Name)
+    End Sub
+
+    <Fact>
+    Public Sub DateFormatChangesTheExample()
+        Dim form = ShowSettingsPage()
+        form.CbDateFormat.Text = "dd.MM.yyyy"
+        Assert.Equal("dd.MM.yyyy", AppSettings.General.DateFormat)
+        Assert.Equal(Date.Now.ToString("dd.MM.yyyy"), form.LbDateFormatExample.Text)
+    End Sub
+
+    <Fact>
+    Public Sub QdasIdSourcesAndSeparatorAreStored()
+        Dim form = ShowSettingsPage()
+        Assert.False(form.CbIdFrom2.Visible)
+
+        form.CbIdFrom1.Text = "K2001"
+        form.CbIdSeparator.Text = "-"
+
+        Assert.Equal({"K2001", "", ""}, AppSettings.QDAS.QdasIdFrom)
+        Assert.True(form.CbIdFrom2.Visible)
+        Assert.Equal("-", AppSettings.QDAS.IdSeparator)
+    End Sub
+
+    <Fact>
+    Public Sub PcDmisSettingsAreStored()
+        Dim form = ShowSettingsPage()
+        form.ChbShowProgress.CheckState = CheckState.Checked
+
+        form.ChbTruePos.CheckState = CheckState.Checked
+        form.ChbInternalPosReporting.CheckState = CheckState.Checked
+        form.ChbMultilineComments.CheckState = CheckState.Unchecked
+        form.ChbMinimizeToTray.CheckState = CheckState.Checked
+        form.RbPcdCmdModeEx.Checked = True
+
+        With AppSettings.PCDMIS
+            Assert.Equal({True, True, False, True}, {.OutputTPAxisOnly, .InternalPositiveReporting, .MultiLineComments, .MinimizeToTray})
+            Assert.Equal(2, .PcdCmdMode)
+        End With
+        Assert.False(AppSettings.Advanced.ShowProgress)
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedSettingsAreStoredAndShown()
+        Dim form = ShowSettingsPage()
+        ImportParts(form, False)
+        form.ChbMinimizeToTray.CheckState = CheckState.Checked
+
+        form.ChbShowProgress.CheckState = CheckState.Checked
+        form.ChbUseAxisLetterEx.CheckState = CheckState.Checked
+        form.CbDecimalPlaces.SelectedIndex = 5
+        form.TbActionLimit.Text = "80"
+
+        With AppSettings.Advanced
+            Assert.Equal({True, True}, {.ShowProgress, .AxLetterExtended})
+            Assert.Equal(5, .DecimalPlaces)
+            Assert.Equal("80", .ActionLimit)
+        End With
+        Assert.False(AppSettings.PCDMIS.MinimizeToTray)
+        Assert.Equal("10.02000", PropertyValue(form, 4))
+    End Sub
+
+    <Fact>
+    Public Sub BatchWindowShowsTheStartParametersOfTheRun()
+        Dim form = ShowSettingsPage()
+        AppStartParameter.Export = ExportType.ASCII
+        AppStartParameter.OutputPath = "C:\out"
+
+        Run(form, "BtBatch_Click", form.BtBatch, EventArgs.Empty)
+
+        Dim batch = VelviLin.My.MyProject.Forms.FormBatch
+        Assert.True(batch.Visible)
+        Dim rows = batch.DgvBatch.Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells(0).Value), Function(r) CStr(r.Cells(1).Value))
+        Assert.Equal("ASCII", rows("Export"))
+        Assert.Equal("C:\out", rows("OutputPath"))
+        Assert.Null(rows("Import"))
+    End Sub
+
+    ''' <summary>
+    ''' Reset asks first; this runs what follows a Yes, with a group collapsed and settings changed.
+    ''' </summary>
+    <Fact>
+    Public Sub ResetGivesTheDefaultsBackWithoutBreakingTheGroupsOrLists()
+        Dim form = ShowSettingsPage()
+        Dim height = RowHeight(form, form.CbLanguage)
+        Run(form, "BtExpand_Click", form.BtGeneral, EventArgs.Empty)
+        form.CbDecimalPlaces.SelectedIndex = 5
+        form.CbDateFormat.Text = "dd.MM.yyyy"
+
+        AppSettings = JsonHandling.GetAppSettings(SettingsFile, True, 0)
+        Run(form, "LoadSettings")
+
+        Assert.Equal(3, AppSettings.Advanced.DecimalPlaces)
+        Assert.Equal(3, form.CbDecimalPlaces.SelectedIndex)
+        Assert.Equal("yyyy-MM-dd", form.CbDateFormat.Text)
+        Assert.Equal(5, form.CbDateFormat.Items.Count)
+        Run(form, "BtExpand_Click", form.BtGeneral, EventArgs.Empty)
+        Assert.Equal(height, RowHeight(form, form.CbLanguage))
+    End Sub
+
+    ''' <summary>
+    ''' A saved ASCII design with the header field K1001, which the settings name, so the page
+    ''' starts with it.
+    ''' </summary>
+    Private Shared Function SettingsWithAsciiDesign() As String
+        Dim folder = NewTempFolder()
+        Dim design As New AsciiDesign With {.ConfigType = ConfigType.ASCII}
+        design.HeaderTraceFields.eg.Add(New Asc_Header With {.Name = "K1001", .Description = "Part"})
+        Dim designFile = Path.Combine(folder, "design.json")
+        JsonHandling.WriteJsonFile(designFile, design)
+        Dim settings = JsonHandling.GetAppSettings(Nothing, True)
+        settings.ASCII.AsciiConfigFile = designFile
+        JsonHandling.WriteJsonFile(Path.Combine(folder, "Settings_VelviLin.json"), New Root(settings))
+        Return folder
+    End Function
+
+    <Fact>
+    Public Sub AsciiHeaderFieldsAreEditedPastedAndDeleted()
+        Dim form = ShowSettingsPage(SettingsWithAsciiDesign())
+        Dim grid = form.DgvAscHeaderTraces
+        Assert.Equal("K1001", grid(0, 0).Value)
+
+        grid.CurrentCell = grid(1, 0)
+        grid.BeginEdit(False)
+        grid.EditingControl.Text = "Part name"
+        grid.EndEdit()
+        Assert.Equal("Part name", AsciiReport.HeaderTraceFields.eg(0).Description)
+
+        Clipboard.SetText("K1004" & vbTab & "Number")
+        grid.CurrentCell = grid(0, 0)
+        Run(form, "DgvHeaderTraces_KeyDown", grid, New KeyEventArgs(Keys.Control Or Keys.V))
+        Assert.Equal({"K1004", "Number"}, {AsciiReport.HeaderTraceFields.eg(0).Name, AsciiReport.HeaderTraceFields.eg(0).Description})
+
+        Run(form, "DgvHeaderTraces_CellMouseUp", grid, New DataGridViewCellMouseEventArgs(0, 0, 0, 0, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)))
+        Dim menu = OpenHeaderMenu()
+        Assert.Equal({LangString("RMC_Copy"), LangString("RMC_Paste"), LangString("RMC_DeleteRow")}, menu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
+        Run(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(menu.Items(2)))
+        Assert.Empty(AsciiReport.HeaderTraceFields.eg)
+    End Sub
+
+    ''' <summary>
+    ''' The copy/paste/delete menu shown for a header grid (Mono keeps every tool strip in
+    ''' ToolStripManager).
+    ''' </summary>
+    Private Shared Function OpenHeaderMenu() As ContextMenuStrip
+        Dim strips = CType(GetType(ToolStripManager).GetField("toolstrips", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), List(Of WeakReference))
+        Return strips.Select(Function(s) s.Target).OfType(Of ContextMenuStrip).Last(Function(m) m.Visible)
+    End Function
+
+    <Fact>
+    Public Sub AsciiFileNamePartsMakeTheExample()
+        Dim form = ShowSettingsPage()
+        Dim parts = form.TlpAsciiOutputFile.Controls.OfType(Of ComboBox).ToArray
+
+        parts(0).SelectedIndex = 1
+        Dim chosen = CType(parts(0).SelectedItem, KeyValuePair(Of String, String))
+
+        Assert.Equal(chosen.Key, AsciiReport.OutputFile.Name(0))
+        Assert.True(parts(1).Visible)
+        Assert.Contains(chosen.Value, form.LblOutputFileNameExample.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ExcelDesignTypeAndDirectionMakeANewDesign()
+        Dim form = ShowSettingsPage()
+
+        form.CbXlDesignType.SelectedIndex = 1
+        Assert.Equal(XlDesignType.XlDesign1, ExcelReport.DesignType)
+        Assert.False(form.DgvReportData.Rows(16).Visible)
+
+        Run(form, "RbDimInColumns_MouseDown", form.RbDimInColumns, LeftClick)
+        Assert.Equal(XlDirection.Column, ExcelReport.ReportFormat)
+        Assert.True(form.RbDimInColumns.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub DroppedFolderAndDesignFileFillTheirBoxes()
+        Dim form = ShowSettingsPage()
+        Dim folder = NewTempFolder()
+        Dim drop = Function(item As String) New DragEventArgs(New DataObject(DataFormats.FileDrop, {item}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+
+        Dim enter = drop(folder)
+        form.Ascii_DragEnter(form.TbOutputPath, enter)
+        Assert.Equal(DragDropEffects.Copy, enter.Effect)
+        Run(form, "OutputPath_DragDrop", form.TbOutputPath, drop(folder))
+        Assert.Equal(folder, AsciiReport.OutputFile.Path)
+
+        Dim design As New AsciiDesign With {.ConfigType = ConfigType.ASCII, .Separator = "|"}
+        Dim designFile = Path.Combine(folder, "design.json")
+        JsonHandling.WriteJsonFile(designFile, design)
+        Run(form, "AsciiConfig_DragDrop", form.TbAsciiConfigFile, drop(designFile))
+        Assert.Equal(designFile, form.TbAsciiConfigFile.Text)
+        Assert.Equal("|", AsciiReport.Separator)
+    End Sub
+
+End Class
