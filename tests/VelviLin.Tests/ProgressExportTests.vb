@@ -210,14 +210,14 @@ Public Class ProgressExportTests
         LoadPart(form)
         Dim file = MakeTemplate(NewTempFolder(), "Master")
 
-        For run = 1 To 3
+        For run As Integer = 1 To 3
             AllDimensions(0).Characteristics(0).MEAS = run
             ExportExcel(form, file)
         Next
 
         Dim wb = ReadBook(file)
         Assert.Equal({"ID", "Master", ReportSheet(1, 1), ReportSheet(2, 1), ReportSheet(3, 1)}, SheetNames(wb))
-        For run = 1 To 3
+        For run As Integer = 1 To 3
             Dim rep = wb.GetSheet(ReportSheet(run, 1))
             Assert.Equal(CDbl(run), Value(rep, "F5"))
             Assert.Equal(20.3, Value(rep, "F6"))
