@@ -539,7 +539,7 @@ Partial Public Class FormFirst
     ''' display. In command mode 2, GetTmpListOnline is started on the thread pool and is not
     ''' awaited.
     ''' </summary>
-    Private Sub PcdEvents_OnStartExecution(ByVal PartProg As PCDLRN.PartProgram)
+    Private Sub PcdEvents_OnStartExecution(ByVal PartProg As PCDLRN.PartProgram) Handles PcdEvents.OnStartExecution
         Try
             If DllConnected() Then
                 ResetListsUsingPcDmis()
@@ -560,7 +560,7 @@ Partial Public Class FormFirst
     ''' only while the first-command flag is False. Progress is updated against the total number of
     ''' commands in Pcd.Cmds.
     ''' </summary>
-    Private Sub PcdEvents_OnObjectExecuted(ByVal PartProg As PCDLRN.PartProgram, ByVal PcdCmd As PCDLRN.Command)
+    Private Sub PcdEvents_OnObjectExecuted(ByVal PartProg As PCDLRN.PartProgram, ByVal PcdCmd As PCDLRN.Command) Handles PcdEvents.OnObjectExecuted
         Const start As Boolean = True
         Pcd.Cmd = PcdCmd
         Try
@@ -595,7 +595,7 @@ Partial Public Class FormFirst
     ''' Stores the routine name and the termination type, and resets the first-command flag. It then
     ''' only starts TimerPcdEndExecution, going through Invoke when called from a non-UI thread.
     ''' </summary>
-    Private Sub PcdEvents_OnEndExecution(ByVal PartProg As PCDLRN.PartProgram, ByVal TerminationType As Integer)
+    Private Sub PcdEvents_OnEndExecution(ByVal PartProg As PCDLRN.PartProgram, ByVal TerminationType As Integer) Handles PcdEvents.OnEndExecution
         Const byInvoke As Boolean = True
         Try
             routineName = Pcd.App?.ActivePartProgram?.Name
