@@ -1,4 +1,13 @@
 Public Class Characteristic
+    ''' <summary>
+    ''' The "#" column of the characteristics grid, which SetCharsDataSource finds by this name: the
+    ''' characteristic's 1-based place in its part.
+    ''' </summary>
+    Public ReadOnly Property Counter As Integer
+        Get
+            Return DimNumber
+        End Get
+    End Property
     Public Property ID As String
     Public Property DisplayID As String
     Public Property FullID As String
@@ -82,10 +91,10 @@ Public Class CharacteristicsList
     Public Property Characteristics As New System.ComponentModel.BindingList(Of Characteristic)
 
     ' Extracted directly from QDS file
-    Public DFileName As String = ""
-    Public DPartDescript As String = ""
-    Public DPartAmendment As String = ""
-    Public DPartNumber As String = ""
+    Public Property DFileName As String = ""
+    Public Property DPartDescript As String = ""
+    Public Property DPartAmendment As String = ""
+    Public Property DPartNumber As String = ""
 
     ' Extracted from Non-QDS file
     Public DatumList As New Dictionary(Of String, String)
