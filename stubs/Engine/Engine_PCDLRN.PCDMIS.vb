@@ -59,8 +59,9 @@ Namespace Engine_PCDLRN
         ''' it has no AXIS but a DIM_TYPE or MEASURED value, and none otherwise (e.g. a feature).
         ''' A field written once applies to every row, a field written once per row gives each row
         ''' its own value; FEATURE and DATUM give Feat1..3 and Datum1..3. index 1 or higher reads that
-        ''' run of the command, a lower index the command as given. path and the keys are taken and
-        ''' not needed. Nothing when there is no command (or no such run).
+        ''' run of the command, a lower index the command as given; the rows of a run of a command
+        ''' that runs more than once carry its pass number in their ID (DIA2[2]). path and the keys
+        ''' are taken and not needed. Nothing when there is no command (or no such run).
         ''' </summary>
         Public Function DimensionCommand(path As String, cmd As Command, Optional index As Integer = -1,
                                          Optional dimensionKey As String = Nothing, Optional geoTolKey As String = Nothing) As List(Of ClassDimension)
@@ -85,7 +86,7 @@ Namespace Engine_PCDLRN
                 Dim axis As String = RowText(source, ENUM_FIELD_TYPES.AXIS, row)
 
                 Dim item As New ClassDimension With {
-                    .ID = source.ID,
+                    .ID = RunId(source),
                     .DimensionType = dimType,
                     .AxisLetter = axis,
                     .AxisLetterExtended = axis,
@@ -143,6 +144,17 @@ Namespace Engine_PCDLRN
                 .Name = source.GetText(ENUM_FIELD_TYPES.TRACE_NAME),
                 .Value = source.GetText(ENUM_FIELD_TYPES.TRACE_VALUE)
             }
+        End Function
+
+        ''' <summary>
+        ''' The ID of a command run: each run of a command that runs more than once (in a loop)
+        ''' carries its pass number, e.g. DIA2[2] for the second pass; other commands their ID.
+        ''' </summary>
+        Private Shared Function RunId(cmd As Command) As String
+            For pass As Integer = 1 To If(cmd.Count > 1, cmd.Count, 0)
+                If cmd.Item(pass) Is cmd Then Return $"{cmd.ID}[{pass}]"
+            Next
+            Return cmd.ID
         End Function
 
         Private Shared Function RunOf(cmd As Command, index As Integer) As Command
