@@ -13,7 +13,7 @@ Namespace PCDLRN
     ''' The running application. Every instance shows the same one: the same part program, events and
     ''' visibility.
     ''' </summary>
-    <ProgId("PCDLRN.Application")>
+    <ProgId("PCDLRN.Application"), Guid("25F8C913-351E-4663-A5E7-54B20D48660E")>
     Public Class Application
 
         ''' <summary>

@@ -1,17 +1,20 @@
 ' Stand-in for PC-DMIS's automation interface (type library PCDLRN), not PC-DMIS: the PCDLRN
 ' executable. It only stays running, so that a search for a running process named PCDLRN finds it;
-' the automation objects themselves are made inside the program that uses them.
+' the automation objects themselves are made inside the program that uses them. With /regserver or
+' /unregserver it registers itself instead (Registration.vb).
 
 Namespace PCDLRN
 
     Friend Module Program
 
-        Sub Main()
+        Function Main(args As String()) As Integer
+            If args.Length > 0 Then Return Registration.Run(args)
             Dim runtime As String = RunningFile()
             If runtime IsNot Nothing AndAlso Path.GetFileName(runtime) <> "PCDLRN" Then RunAsPCDLRN(runtime)
             Console.WriteLine("PCDLRN stand-in (not PC-DMIS) is running; end it with Ctrl+C or kill.")
             Thread.Sleep(Timeout.Infinite)
-        End Sub
+            Return 0
+        End Function
 
         ''' <summary>
         ''' Other processes see a Mono process under the name of the runtime's file (mono-sgen), not
