@@ -1,13 +1,4 @@
 Public Class Characteristic
-    ''' <summary>
-    ''' The "#" column of the characteristics grid, which SetCharsDataSource finds by this name: the
-    ''' characteristic's 1-based place in its part.
-    ''' </summary>
-    Public ReadOnly Property Counter As Integer
-        Get
-            Return DimNumber
-        End Get
-    End Property
     Public Property ID As String
     Public Property DisplayID As String
     Public Property FullID As String

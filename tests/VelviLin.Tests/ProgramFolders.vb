@@ -15,9 +15,6 @@ Module ProgramFolders
         Dim version = FileVersionInfo.GetVersionInfo(System.Windows.Forms.Application.ExecutablePath).ProductVersion
         Dim folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "Fabrikam\LanreFen Universal Converter", version)
         Directory.CreateDirectory(folder)
-        ' Under MONO_IOMAP=all a file is opened with "\" read as "/", while folders are made and
-        ' found by the name as written; the error log the program writes there needs both.
-        Directory.CreateDirectory(folder.Replace("\"c, "/"c))
         Return folder
     End Function
 
