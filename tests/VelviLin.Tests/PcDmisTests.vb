@@ -77,6 +77,9 @@ DIMENSION ID=LOC4 DIM_TYPE=LOCATION FEATURE=CIR4 AXIS=Z NOMINAL=0 MEASURED=0.002
 
     Public Sub New(standIn As PcdlrnProcess)
         ResetProgramState()
+        ' The designs as the window's Load leaves them when none is configured.
+        AsciiReport = GetAsciiReport(AppSettings.ASCII.AsciiConfigFile)
+        ExcelReport = GetExcelReport(AppSettings.EXCEL.ExcelConfigFile)
         LicenseValid = True
         LicenseInfo = New Engine_PCDLRN.License.LicenseInfos With {.AdditionalOptions = New List(Of String) From {"0"}}
         Options = New Available.Options
