@@ -408,8 +408,9 @@ Friend Module Mdl_XlDesign1
 
                 XlRng = XlSheet(String.Format("{0}{1}:{2}{3}", row.Cells(0).ColLetter, startRow, row.Cells(0).ColLetter, lastRow))
                 ' Value2 of a multi-cell range is a 1-based Object(,); Cast flattens it in
-                ' row-major order, which for a single column is simply top to bottom.
-                Dim lstXlID = CType(XlRng.Value2, Object(,)).Cast(Of Object).Select(Function(s) CType(s, String)).ToList
+                ' row-major order, which for a single column is simply top to bottom. A single
+                ' characteristic gives a one-cell range, whose Value2 is the bare value.
+                Dim lstXlID = If(TryCast(XlRng.Value2, Object(,)), New Object(,) {{XlRng.Value2}}).Cast(Of Object).Select(Function(s) CType(s, String)).ToList
                 '   This avoids writing empty column when it was just inserted with a new vc
                 Dim hasContents = (From v As String In lstXlID Where v IsNot Nothing).Any
                 If hasContents Then
@@ -645,7 +646,7 @@ Friend Module Mdl_XlDesign1
             If col.Cells IsNot Nothing Then
                 Dim row = col.Cells(0).Row
                 XlRng = XlSheet(String.Format("{0}{1}:{2}{3}", startColLetter, row, endColLetter, row))
-                Dim lstXlID = CType(XlRng.Value2, Object(,)).Cast(Of Object).Select(Function(s) CType(s, String)).ToList
+                Dim lstXlID = If(TryCast(XlRng.Value2, Object(,)), New Object(,) {{XlRng.Value2}}).Cast(Of Object).Select(Function(s) CType(s, String)).ToList
                 '   This avoids writing empty column when it was just inserted with a new vc
                 Dim hasContents = (From v As String In lstXlID Where v IsNot Nothing).Any
                 If hasContents Then
