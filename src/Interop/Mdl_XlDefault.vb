@@ -374,10 +374,12 @@ _XLOPENED:
             Dim splitSheetStr As New List(Of String)
             Dim lastPage As Integer = CustInt0
             For Each sheet As Worksheet In wb.Sheets
-                ' Splitting on underscore and dot turns name_2.3 into name, 2 and 3. Only names
-                ' that split into CustInt3 parts and whose first part matches the report name with
-                ' Like are counted.
-                splitSheetStr = sheet.Name.ToString.Split({"_"c, "."c}).ToList
+                ' Splitting at the last underscore and then on the dot turns name_2.3 into name, 2
+                ' and 3, also when the report name holds an underscore itself (Excel_Report). Only
+                ' names that split into CustInt3 parts and whose first part matches the report name
+                ' with Like are counted.
+                Dim cut As Integer = sheet.Name.LastIndexOf("_"c)
+                splitSheetStr = $"{sheet.Name.Substring(CustInt0, Math.Max(cut, CustInt0))}.{sheet.Name.Substring(cut + CustInt1)}".Split("."c).ToList
                 If splitSheetStr(CustInt0) Like XlReportName Then
                     If splitSheetStr.Count <> CustInt3 Then Continue For
                     listOfReportSheets.Add(splitSheetStr)
@@ -389,7 +391,7 @@ _XLOPENED:
             If lastPage > 0 Then
                 reportNum = lastPage
                 ' Page 1 of the highest report is chosen, not the last page of that report.
-                sheetName = String.Concat(XlReportName, "_", lastPage, ".1")
+                sheetName = $"{XlReportName}_{lastPage}.1"
             End If
             Return sheetName
         Catch ex As Exception
