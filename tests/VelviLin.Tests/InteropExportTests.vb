@@ -270,7 +270,7 @@ Public Class InteropExportTests
         ExcelReport.OutputFile = New XlOutFile With {.Name = New List(Of String) From {LangString("CbXlOutputFileNameItem1")}, .UseCounter = True}
         LoadPart()
 
-        Export(WindowsPath(book))
+        Export(book)
 
         Assert.Null(Cell(ReadBook(book).GetSheet("Master"), id1))
         Dim sheet = ReadBook(Path.Combine(folder, "P-100_0001.xlsx")).GetSheet("Master")
@@ -307,7 +307,7 @@ Public Class InteropExportTests
         AppStartParameter.SecondResultType = "OOT,CRIT"
         LoadPart()
 
-        Export(WindowsPath(book))
+        Export(book)
 
         Dim second As String = Assert.Single(Directory.GetFiles(folder, "Second_Report_*.xlsx"))
         Dim sheet = ReadBook(second).GetSheet("Master")
@@ -380,15 +380,6 @@ Public Class InteropExportTests
     Private Sub Export(file As String)
         GetType(FormFirst).GetMethod("ExportExcel", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {file, False})
     End Sub
-
-    ''' <summary>
-    ''' A file name as a Windows file dialog gives it. Once output file settings exist, the program
-    ''' takes a "/" in a workbook name for its template/target separator (ExcelTemplateFileName),
-    ''' so those tests pass the path with backslashes, which Mono maps with MONO_IOMAP=all.
-    ''' </summary>
-    Private Shared Function WindowsPath(file As String) As String
-        Return file.Replace("/"c, "\"c)
-    End Function
 
     ''' <summary>
     ''' Runs export and answers the measurement-number dialog it shows as a user would: types
