@@ -390,8 +390,8 @@ Public Class InteropExportTests
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
-                    Dim dialog = Application.OpenForms.OfType(Of FormSetNumber).FirstOrDefault()
-                    If dialog Is Nothing OrElse Not dialog.Visible Then Return
+                    Dim dialog = Application.OpenForms.OfType(Of FormSetNumber).FirstOrDefault(Function(f) f.Visible)
+                    If dialog Is Nothing Then Return
                     timer.Stop()
                     asked = True
                     If answer IsNot Nothing Then dialog.Controls.Find("TbMeasNumber", True)(0).Text = answer
