@@ -20,6 +20,7 @@ Public Class ProgressExportTests
     ''' The Excel export button sets the export type before the export runs.
     ''' </summary>
     Private Shared Function NewForm() As FormFirst
+        EnsureWorkingPath()
         Dim form As New FormFirst
         ResetProgramState()
         LicenseValid = True
