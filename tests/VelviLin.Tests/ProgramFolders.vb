@@ -38,6 +38,18 @@ Module ProgramFolders
     End Sub
 
     ''' <summary>
+    ''' The application framework's main window, once gone, posts the message that ends the
+    ''' application's message loop. No such loop runs in the tests, so the next modal window would
+    ''' take it and close at once; a modal window shown and closed here takes it instead.
+    ''' </summary>
+    Public Sub TakeEndOfLoopMessage()
+        Using taker As New System.Windows.Forms.Form With {.ShowInTaskbar = False}
+            AddHandler taker.Shown, Sub() taker.Close()
+            taker.ShowDialog()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A new empty folder for a test's files.
     ''' </summary>
     Public Function NewTempFolder() As String

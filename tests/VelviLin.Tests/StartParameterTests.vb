@@ -258,6 +258,7 @@ Public Class StartParameterTests
     Public Sub Dispose() Implements IDisposable.Dispose
         boxWatch.Dispose()
         If form IsNot Nothing AndAlso Not form.IsDisposed Then form.Dispose()
+        TakeEndOfLoopMessage()
         If pcdlrn <> 0 Then
             Process.GetProcessById(pcdlrn).Kill()
             WaitFor(Function() Process.GetProcessesByName("PCDLRN").All(Function(p) p.Id <> pcdlrn))

@@ -30,6 +30,7 @@ Public Class StartTests
         Finally
             form.Close()
             form.Dispose()
+            TakeEndOfLoopMessage()
         End Try
     End Sub
 
@@ -73,6 +74,7 @@ Public Class StartTests
         Finally
             form.Close()
             form.Dispose()
+            TakeEndOfLoopMessage()
         End Try
     End Sub
 End Class
