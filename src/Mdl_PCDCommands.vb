@@ -70,7 +70,7 @@ Module Mdl_PcdCommands
                             AppSettings.CloseInLoop = True
                             Exit Sub
                         Else
-                            PcdTraces.Add(New ClsTrace With {.Name = PcdTraceFieldCmd.Name, .Value = PcdTraceFieldCmd.Value})
+                            PcdTraces.Add(New ClsTrace With {.Name = PcdTraceFieldCmd.Name, .Value = PcdTraceFieldCmd.Value, .TraceID = PcdTraceFieldCmd.Name})
                         End If
                     End If
                 Case Cmmd.IsComment

@@ -28,6 +28,9 @@ Public Class InteropExportTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         form.Dispose()
+        Environment.SetEnvironmentVariable("PCDLRN_PARTPROGRAM", Nothing)
+        LicenseInfo = Nothing
+        Options = Nothing
     End Sub
 
 #Region "Default design (J15)"
@@ -206,9 +209,8 @@ Public Class InteropExportTests
                   {XlPropName.ID, "B", ""}, {XlPropName.Skipped, "A", "5"}, {XlPropName.Actual, "D", ""}, {XlPropName.DEV, "E", ""})
         ExcelReport.TraceFields.GeneralTraceFields.SheetName = "LOT"
         ExcelReport.TraceFields.GeneralTraceFields.MeasNumber = "RUN"
-        PcdTraces = New BindingList(Of ClsTrace) From {
-            New ClsTrace With {.TraceID = "lot", .Value = "Lot 7"}, New ClsTrace With {.TraceID = "run", .Value = "2"}}
-        LoadPart()
+        ImportPart("TRACEFIELD TRACE_NAME=lot TRACE_VALUE=""Lot 7""
+TRACEFIELD TRACE_NAME=run TRACE_VALUE=2")
 
         Export(book)
 
@@ -231,9 +233,8 @@ Public Class InteropExportTests
                   {XlPropName.ID, "B", ""}, {XlPropName.Skipped, "A", "5"}, {XlPropName.Actual, "D", ""}, {XlPropName.DEV, "E", ""})
         ExcelReport.TraceFields.GeneralTraceFields.SheetName = "LOT"
         ExcelReport.TraceFields.GeneralTraceFields.MeasNumber = "RUN"
-        PcdTraces = New BindingList(Of ClsTrace) From {
-            New ClsTrace With {.TraceID = "LOT", .Value = "Master"}, New ClsTrace With {.TraceID = "RUN", .Value = "1"}}
-        LoadPart()
+        ImportPart("TRACEFIELD TRACE_NAME=LOT TRACE_VALUE=Master
+TRACEFIELD TRACE_NAME=RUN TRACE_VALUE=1")
         Export(book)
         UsedCharList(0).MEAS = 10.07
 
@@ -367,6 +368,26 @@ Public Class InteropExportTests
         AllDimensions.Add(part)
         UsedDimensions = AllDimensions.ToList
         UsedCharList = part.Characteristics.ToList
+    End Sub
+
+    ''' <summary>
+    ''' The part of LoadPart as the PC-DMIS import reads it from the stand-in's part program, after
+    ''' the given trace field lines.
+    ''' </summary>
+    Private Sub ImportPart(traceFields As String)
+        Dim program As String = Path.Combine(folder, "Part.PRG")
+        File.WriteAllText(program, $"PART_HEADER SERIALNUMBER=P-100
+{traceFields}
+DIMENSION ID=D1 AXIS=X NOMINAL=10 MEASURED=10.05 PLUS_TOL=0.1 MINUS_TOL=-0.1
+DIMENSION ID=D2 AXIS=Y NOMINAL=20 MEASURED=20.3 PLUS_TOL=0.2 MINUS_TOL=-0.2
+DIMENSION ID=D3 AXIS=D NOMINAL=5 MEASURED=4.98 PLUS_TOL=0.05 MINUS_TOL=-0.05
+")
+        Environment.SetEnvironmentVariable("PCDLRN_PARTPROGRAM", program)
+        LicenseInfo = New Engine_PCDLRN.License.LicenseInfos With {.AdditionalOptions = New List(Of String) From {"0"}}
+        Options = New Available.Options
+        Using standIn As New PcdlrnProcess
+            PcDmisTests.LeftClick(form.PbImportPcd)
+        End Using
     End Sub
 
     Private Shared Function NewChar(id As String, nom As Double, meas As Double, utol As Double, ltol As Double, quantity As Integer) As Characteristic
