@@ -118,10 +118,11 @@ Namespace Engine_PCDLRN
                     .Skipped = source.Skipped
                 }
                 ' The deviation is measured minus nominal; out of tolerance is how far the measured
-                ' value lies beyond nominal + plus tolerance + bonus or below nominal - minus tolerance.
+                ' value lies beyond nominal + plus tolerance + bonus or below nominal + minus tolerance
+                ' (the minus tolerance with its sign, as the part program writes it: -0.1).
                 item.Deviation = item.Measured - item.Nominal
                 Dim upper As Double = item.Nominal + item.UTol + item.Bonus
-                Dim lower As Double = item.Nominal - item.LTol
+                Dim lower As Double = item.Nominal + item.LTol
                 If item.Measured > upper Then
                     item.OutOfTol = item.Measured - upper
                 ElseIf item.Measured < lower Then

@@ -101,7 +101,7 @@ DIMENSION ID=LOC4 DIM_TYPE=LOCATION FEATURE=CIR4 AXIS=Z NOMINAL=0 MEASURED=0.002
         Environment.SetEnvironmentVariable("PCDLRN_PARTPROGRAM", file)
     End Sub
 
-    Private Shared Sub LeftClick(box As PictureBox)
+    Friend Shared Sub LeftClick(box As PictureBox)
         GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(box, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
     End Sub
 
@@ -147,6 +147,22 @@ DIMENSION ID=LOC4 DIM_TYPE=LOCATION FEATURE=CIR4 AXIS=Z NOMINAL=0 MEASURED=0.002
             Assert.Equal("V1=OK", String.Join(" ", PcdAssignments.Select(Function(a) $"{a.Name}={a.Value}")))
             Assert.Equal(part.Characteristics.Count, form.DgvCharacteristics.RowCount)
             Assert.Equal(LangString("Status_PcdMRWasRead"), form.StatusFirst.Text)
+        End Using
+    End Sub
+
+    ' The minus tolerance comes with its sign: 10.02 for 10 +0.1/-0.1 is good (class 1), 4.85 for
+    ' 5 +0.1/-0.1 lies 0.05 below its lower limit (class 3).
+    <Fact>
+    Public Sub SignedMinusToleranceGivesTheToleranceClass()
+        OpenPartProgram("PART_HEADER PARTNAME=Plate
+DIMENSION ID=LOC1 DIM_TYPE=LOCATION AXIS=X NOMINAL=10 MEASURED=10.02 PLUS_TOL=0.1 MINUS_TOL=-0.1 AXIS=Y NOMINAL=5 MEASURED=4.85 PLUS_TOL=0.1 MINUS_TOL=-0.1
+")
+        Using form As New FormFirst
+            LeftClick(form.PbImportPcd)
+
+            Dim chars = AllDimensions(0).Characteristics
+            Assert.Equal({0, -0.05}, chars.Select(Function(c) Math.Round(c.OOT, 9)))
+            Assert.Equal({1, 3}, chars.Select(Function(c) c.Quantity))
         End Using
     End Sub
 
