@@ -556,6 +556,8 @@ Partial Public Class FormFirst
 
                 If source.Count > 0 Then
                     .DataSource = New BindingSource(source, Nothing)
+                    ' The rule of RowsAdded, which Mono does not raise for a new binding.
+                    TbSearch.Enabled = .RowCount > 0
 
                     Dim curChar As Characteristic = source.First
 

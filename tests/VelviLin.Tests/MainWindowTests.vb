@@ -141,7 +141,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub SearchBoxEnterFindsTheCharacteristicOrMarksNoMatch()
         Dim form = ShowMainWindow()
-        ImportParts(form, False)
+        ImportParts(form)
         Dim box = form.TbSearch
 
         box.Text = "d2"
@@ -154,6 +154,14 @@ Public Class MainWindowTests
         Run(box, "OnKeyPress", New KeyPressEventArgs("x"c))
         Run(box, "OnKeyDown", New KeyEventArgs(Keys.Enter))
         Assert.Equal(Color.Red, box.BorderColor)
+
+        ' After a switch to the other file the box searches that file's characteristics.
+        form.CbFileName.SelectedIndex = 1
+        Assert.True(box.Enabled)
+        box.Text = "e1"
+        Run(box, "OnKeyPress", New KeyPressEventArgs("1"c))
+        Run(box, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Assert.Equal("E1", PropertyValue(form, 1))
     End Sub
 
     <Fact>
