@@ -792,13 +792,21 @@ _XLOPENED:
                 Dim [char] As Characteristic = outputChars(charIndex)
                 ' Free rows are searched only for the first characteristic and then kept for the
                 ' whole run. rowIndex is searched among all characteristic rows; NOM_Row, UTOL_Row
-                ' and LTOL_Row among the Actual, DEV and OOT rows.
+                ' and LTOL_Row among the Actual, DEV and OOT rows of the sheet the run goes to.
                 If charIndex = CustInt0 Then
                     cellIndex = CustInt0
                     rng = report(ReportProperty.Skipped)
                     columnLetter = rng.Cells.First.ColLetter
                     rowIndex = NextFreeRowIndex(columnLetter, listOfCharacteristicRows)
                     rng = report(ReportProperty.Actual)
+                    ' When the first free row lies past the last Actual row or at the sheet's last
+                    ' row, report reportNum+1 is started at the first row, and the Actual, DEV and
+                    ' OOT rows are searched on it.
+                    If (rowIndex > rng.Cells.Last.Row) OrElse (rowIndex > XlSheet.Rows.Count - CustInt1) Then
+                        CreateReportSheet(XlBook, reportNum + CustInt1, pageNum)
+                        cellIndex = CustInt0
+                        rowIndex = listOfCharacteristicRows.First
+                    End If
                     If rng.Cells IsNot Nothing Then
                         rowValue = rng.Cells.Select(Function(x) x.Row).ToArray
                         NOM_Row = NextFreeRowIndex(columnLetter, rowValue)
@@ -813,15 +821,6 @@ _XLOPENED:
                         rowValue = rng.Cells.Select(Function(x) x.Row).ToArray
                         LTOL_Row = NextFreeRowIndex(columnLetter, rowValue)
                     End If
-                End If
-                rng = report(ReportProperty.Actual)
-                ' rowIndex is set only on the first characteristic and here. The check therefore
-                ' starts report reportNum+1 at the first row when the first free row lies past the
-                ' last Actual row or at the sheet's last row.
-                If (rowIndex > rng.Cells.Last.Row) OrElse (rowIndex > XlSheet.Rows.Count - CustInt1) Then
-                    CreateReportSheet(XlBook, reportNum + CustInt1, pageNum)
-                    cellIndex = CustInt0
-                    rowIndex = listOfCharacteristicRows.First
                 End If
                 rng = report(ReportProperty.Skipped)
                 ' Past the last Skipped column, the next page of the same report is created and

@@ -185,9 +185,11 @@ Public Class ExcelDefault
                     ' Example: if one UTOL in the measurement data differs from the sheet,
                     ' IsChanged returns True and the book is copied to a new name. The recursive
                     ' call then repeats every check on that copy, so recursion ends only when the
-                    ' copy's ID sheet passes IsChanged.
+                    ' copy's ID sheet passes IsChanged. The copy has no report sheet, so the sheet
+                    ' name handed on from an earlier export is dropped and one is created.
                     Dim newName As String = NewExcelBookName(export.File, False)
                     If XL.CopyExcelBook(XL.Book, newName, XL.MasterSheet) Then
+                        XL.UsedSheet = Nothing
                         Return WriteIDSheet(XL.Book, export)
                     Else
                         Return False
@@ -747,6 +749,16 @@ Public Class ExcelDefault
                         ' 13.
                         rowIndex = NextFreeRowIndex(columnIndex, nextColumn)
 
+                        'get next free space and check if need to create new sheet/add report headers
+                        If rowIndex > report(11).Cells.Last.Row OrElse rowIndex > XL.Sheet.Rows.Count - 1 Then
+                            ' This check runs once per run, before the Meas, Dev and OOL rows are
+                            ' searched, so they are searched on the new sheet. It requires report(11)
+                            ' to have cells, or the exception handler ends the write.
+                            CreateReportSheet(XL.Book, XL.ReportNum + 1, XL.PageNum)
+                            index = 0
+                            rowIndex = nextColumn.First
+                        End If
+
                         If report(11).Cells IsNot Nothing Then
                             Dim nRow() As Integer = (From x As ReportCell In report(11).Cells Select x.Row).ToArray
                             nameRow = NextFreeRowIndex(columnIndex, nRow)
@@ -760,16 +772,6 @@ Public Class ExcelDefault
                             oolRow = NextFreeRowIndex(columnIndex, oRow)
                         End If
                 End Select
-
-                'get next free space and check if need to create new sheet/add report headers
-                If rowIndex > report(11).Cells.Last.Row OrElse rowIndex > XL.Sheet.Rows.Count - 1 Then
-                    ' This check runs for every characteristic, but rowIndex changes only at s = 0
-                    ' and here, so it can fire at most once per run. It requires report(11) to
-                    ' have cells, or the exception handler ends the write.
-                    CreateReportSheet(XL.Book, XL.ReportNum + 1, XL.PageNum)
-                    index = 0
-                    rowIndex = nextColumn.First
-                End If
 
                 ' Example: with 15 slot columns, the 16th characteristic opens page PageNum + 1
                 ' and restarts at the first slot column on the same run row.

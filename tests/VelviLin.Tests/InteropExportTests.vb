@@ -128,6 +128,28 @@ Public Class InteropExportTests
     End Sub
 
     <Fact>
+    Public Sub DefaultDesignByColumnStartsNextReportWhenRunRowsAreFull()
+        Dim book As String = NewTemplate("Report.xlsx")
+        UseDesign(XlDirection.Column, XlDesignType.Default,
+                  {XlPropName.ID, "", "3"}, {XlPropName.Skipped, "B-F", "5"}, {XlPropName.Date, "A", ""},
+                  {XlPropName.Actual, "", "6-7"}, {XlPropName.DEV, "", "9-10"})
+        LoadPart()
+        For run As Integer = 1 To 3
+            UsedCharList(0).MEAS = 10 + run / 100
+            UsedCharList(0).DEV = run / 100
+            Export(book)
+        Next
+
+        Dim wb = ReadBook(book)
+        Assert.Equal({10.01, 10.02}, {Number(wb.GetSheet("Excel_Report_1.1"), "B6"), Number(wb.GetSheet("Excel_Report_1.1"), "B7")})
+        Dim nextReport = wb.GetSheet("Excel_Report_2.1")
+        Assert.Equal(New Date(2025, 3, 24), Cell(nextReport, "A6").DateCellValue.Value)
+        Assert.Equal({10.03, 0.03}, {Number(nextReport, "B6"), Number(nextReport, "B9")})
+        Assert.Null(Cell(nextReport, "B8"))
+        Assert.Null(Cell(nextReport, "B11"))
+    End Sub
+
+    <Fact>
     Public Sub DefaultDesignChangedProgramStartsNewWorkbook()
         Dim book As String = NewTemplate("Report.xlsx")
         UseDesign(XlDirection.Row, XlDesignType.Default,

@@ -90,8 +90,8 @@ Public Class ProgressExportTests
         Return file
     End Function
 
-    Private Shared Sub ExportExcel(form As FormFirst, file As String)
-        GetType(FormFirst).GetMethod("ExportExcel", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, New Object() {file, False})
+    Private Shared Sub ExportExcel(form As FormFirst, file As String, Optional all As Boolean = False)
+        GetType(FormFirst).GetMethod("ExportExcel", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, New Object() {file, all})
     End Sub
 
     Private Shared Function ReadBook(file As String) As IWorkbook
@@ -198,6 +198,33 @@ Public Class ProgressExportTests
     End Sub
 
     ''' <summary>
+    ''' By column, a run that finds every run row taken opens the next report sheet and writes its
+    ''' date and values into that sheet's first run rows.
+    ''' </summary>
+    <Fact>
+    Public Sub DefaultByColumnOpensNextReportSheetWhenTheRunsAreTaken()
+        Dim form = NewForm()
+        NewDesign(XlDesignType.Default, XlDirection.Column)
+        Place(XlPropName.Skipped, "B-E", "2")
+        Place(XlPropName.Date, "A", "")
+        Place(XlPropName.Actual, "", "6-7")
+        Place(XlPropName.DEV, "", "9-10")
+        LoadPart(form)
+        Dim file = MakeTemplate(NewTempFolder(), "Master")
+
+        For run As Integer = 1 To 3
+            AllDimensions(0).Characteristics(0).MEAS = 10 + run / 100
+            AllDimensions(0).Characteristics(0).DEV = run / 100
+            ExportExcel(form, file)
+        Next
+
+        Dim wb = ReadBook(file)
+        Assert.Equal(New Object() {10.01, 10.02}, Values(wb.GetSheet(ReportSheet(1, 1)), "B6", "B7"))
+        Dim rep = wb.GetSheet(ReportSheet(2, 1))
+        Assert.Equal(New Object() {#5/6/2024#, 10.03, Nothing, 0.03, Nothing}, Values(rep, "A6", "B6", "B8", "B9", "B11"))
+    End Sub
+
+    ''' <summary>
     ''' A run that finds every run column of the last report taken opens the next report sheet;
     ''' the next export starts from the last report, not from the first.
     ''' </summary>
@@ -224,6 +251,49 @@ Public Class ProgressExportTests
             Assert.Equal(20.3, Value(rep, "F6"))
             Assert.Null(Value(rep, "G5"))
         Next
+    End Sub
+
+    ''' <summary>
+    ''' The export of all loaded files, the second with another nominal: its ID sheet differs, so
+    ''' its values go into a copy of the workbook, on a report sheet of their own.
+    ''' </summary>
+    <Fact>
+    Public Sub DefaultExportOfAllFilesWritesChangedPartIntoCopy()
+        Dim form = NewForm()
+        NewDesign(XlDesignType.Default, XlDirection.Row)
+        Place(XlPropName.Skipped, "A", "5-9")
+        Place(XlPropName.NOM, "C", "")
+        Place(XlPropName.Actual, "F-H", "")
+        LoadPart(form)
+        LoadPart(form)
+        AllDimensions(1).Characteristics(1).NOM = 21
+        form.CbFileName.SelectedIndex = 1
+        Dim folder = NewTempFolder()
+        Dim file = MakeTemplate(folder, "Master")
+
+        ' An error box would wait for a click: any that opens is closed, and the test fails.
+        Dim boxes As Integer = 0
+        Using closer As New Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name.Contains("MessageBox")).ToList
+                                            boxes += 1
+                                            box.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            ExportExcel(form, file, True)
+        End Using
+
+        Assert.Equal(0, boxes)
+        Dim first = ReadBook(file).GetSheet(ReportSheet(1, 1))
+        Assert.Equal(New Object() {10.0, 20.0, 5.0}, Values(first, "C5", "C6", "C7"))
+        Assert.Equal(New Object() {10.05, 20.3, 4.99}, Values(first, "F5", "F6", "F7"))
+        Assert.Null(Value(first, "G5"))
+        Dim copy = ReadBook(Directory.GetFiles(folder, "Report_ID_*.xlsx").Single)
+        Assert.Equal({"ID", "Master", ReportSheet(1, 1)}, SheetNames(copy))
+        Dim second = copy.GetSheet(ReportSheet(1, 1))
+        Assert.Equal(New Object() {10.0, 21.0, 5.0}, Values(second, "C5", "C6", "C7"))
+        Assert.Equal(New Object() {10.05, 20.3, 4.99}, Values(second, "F5", "F6", "F7"))
     End Sub
 
     ''' <summary>
