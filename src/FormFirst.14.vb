@@ -221,6 +221,8 @@ Partial Public Class FormFirst
                 ' dropped.
                 For Each row As String In clpBoard.Split(New String() {vbCrLf}, StringSplitOptions.None)
                     Dim columnIx As Integer = startColumnIndex
+                    ' Mono's own add for the new row breaks the moves below; its item is added first.
+                    If dgv.Rows(startRowIndex).IsNewRow Then dgv.DataSource.AddNew()
                     For Each value As String In row.Split(New Char() {CChar(vbTab)}, StringSplitOptions.None)
                         If columnIx >= numCols Then Exit For
 

@@ -31,7 +31,13 @@ Partial Public Class FormFirst
             Dim isFirstColumn As Boolean? = dgv.CurrentCell?.ColumnIndex = 0
             If Not isFirstColumn.HasValue OrElse isFirstColumn.GetValueOrDefault Then
                 If (dgv.CurrentCell?.RowIndex > -1) AndAlso isFirstColumn.HasValue Then
+                    ' Mono adds the new row's item only after this event, through an EndEdit that
+                    ' enters it again without end; the item is added here, the new row held back
+                    ' meanwhile, and editing goes on in its row.
+                    If dgv.CurrentRow.IsNewRow Then dgv.CurrentCell = Nothing : dgv.AllowUserToAddRows = False : AsciiReport.OutputValues.AscValue.Add(New Asc_Values) : dgv.AllowUserToAddRows = True : dgv.CurrentCell = dgv(0, dgv.NewRowIndex - 1) : Exit Sub
                     dgv.BeginEdit(False)
+                    ' Mono's combo editor opens on the list's last position, not the cell's value.
+                    CType(dgv.EditingControl, ComboBox).SelectedItem = dgv.CurrentCell.Value
                     Dim rowHeader As String = (dgv.CurrentCell.RowIndex + 1).ToString
                     dgv.Rows(dgv.CurrentCell.RowIndex).HeaderCell.Value = rowHeader
                     ' Assumes the first column edits through a combo box; any other editing
@@ -55,6 +61,8 @@ Partial Public Class FormFirst
     End Sub
 
     Private Sub CbOutputFileSeparator_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CbOutputFileSeparator.SelectedIndexChanged
+        ' Mono's drop-down list raises no TextChanged for a pick, so its Text binding is written here.
+        CbOutputFileSeparator.DataBindings("Text")?.WriteValue()
         If formIsLoaded Then UpdateLblOutputFileExample()
     End Sub
 

@@ -232,6 +232,38 @@ Public Class SettingsPageTests
         Assert.Contains(chosen.Value, form.LblOutputFileNameExample.Text)
     End Sub
 
+    ''' <summary>
+    ''' Entering the new row opens the column list; the item picked there is a column of the design.
+    ''' </summary>
+    <Fact>
+    Public Sub OutputColumnIsAddedThroughTheGridsColumnList()
+        Dim form = ShowSettingsPage()
+        Dim grid = form.DgvAsciiValues
+        Dim column = DescriptAscReportDesign().Values(3)
+
+        grid.CurrentCell = grid(0, grid.NewRowIndex)
+        Dim list = CType(grid.EditingControl, DataGridViewComboBoxEditingControl)
+        Assert.True(list.DroppedDown)
+        list.SelectedItem = column
+        grid.EndEdit()
+
+        Assert.Equal(column, AsciiReport.OutputValues.AscValue.Single().ID)
+    End Sub
+
+    <Fact>
+    Public Sub PickedFileNameSeparatorJoinsTheExportName()
+        Dim form = ShowSettingsPage()
+        ImportParts(form, False)
+        form.TbOutputPath.Text = NewTempFolder()
+        Dim parts = form.TlpAsciiOutputFile.Controls.OfType(Of ComboBox).ToArray
+        parts(0).SelectedIndex = 1
+        parts(1).SelectedIndex = 2
+
+        form.CbOutputFileSeparator.SelectedIndex = 3
+
+        Assert.EndsWith("Housing-B.csv", AsciiFileName(form.TlpAsciiOutputFile))
+    End Sub
+
     <Fact>
     Public Sub ExcelDesignTypeAndDirectionMakeANewDesign()
         Dim form = ShowSettingsPage()
