@@ -34,7 +34,14 @@ Partial Public Class FormFirst
                     ' Mono adds the new row's item only after this event, through an EndEdit that
                     ' enters it again without end; the item is added here, the new row held back
                     ' meanwhile, and editing goes on in its row.
-                    If dgv.CurrentRow.IsNewRow Then dgv.CurrentCell = Nothing : dgv.AllowUserToAddRows = False : AsciiReport.OutputValues.AscValue.Add(New Asc_Values) : dgv.AllowUserToAddRows = True : dgv.CurrentCell = dgv(0, dgv.NewRowIndex - 1) : Exit Sub
+                    If dgv.CurrentRow.IsNewRow Then
+                        dgv.CurrentCell = Nothing
+                        dgv.AllowUserToAddRows = False
+                        AsciiReport.OutputValues.AscValue.Add(New Asc_Values)
+                        dgv.AllowUserToAddRows = True
+                        dgv.CurrentCell = dgv(0, dgv.NewRowIndex - 1)
+                        Exit Sub
+                    End If
                     dgv.BeginEdit(False)
                     ' Mono's combo editor opens on the list's last position, not the cell's value.
                     CType(dgv.EditingControl, ComboBox).SelectedItem = dgv.CurrentCell.Value
