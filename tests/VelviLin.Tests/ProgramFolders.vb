@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Reflection
 Imports VelviLin
 
 ' The program keeps its state in module-wide globals, so the tests run one at a time.
@@ -47,6 +48,17 @@ Module ProgramFolders
             AddHandler taker.Shown, Sub() taker.Close()
             taker.ShowDialog()
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Closes the message boxes that are open, which would otherwise wait for a click, and adds
+    ''' their texts to boxes.
+    ''' </summary>
+    Public Sub CloseMessageBoxes(boxes As List(Of String))
+        For Each box In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+            boxes.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)?.GetValue(box)))
+            box.Close()
+        Next
     End Sub
 
     ''' <summary>

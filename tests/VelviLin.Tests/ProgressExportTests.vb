@@ -272,19 +272,14 @@ Public Class ProgressExportTests
         Dim file = MakeTemplate(folder, "Master")
 
         ' An error box would wait for a click: any that opens is closed, and the test fails.
-        Dim boxes As Integer = 0
+        Dim boxes As New List(Of String)
         Using closer As New Timer With {.Interval = 200}
-            AddHandler closer.Tick, Sub()
-                                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name.Contains("MessageBox")).ToList
-                                            boxes += 1
-                                            box.Close()
-                                        Next
-                                    End Sub
+            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
             closer.Start()
             ExportExcel(form, file, True)
         End Using
 
-        Assert.Equal(0, boxes)
+        Assert.Empty(boxes)
         Dim first = ReadBook(file).GetSheet(ReportSheet(1, 1))
         Assert.Equal(New Object() {10.0, 20.0, 5.0}, Values(first, "C5", "C6", "C7"))
         Assert.Equal(New Object() {10.05, 20.3, 4.99}, Values(first, "F5", "F6", "F7"))

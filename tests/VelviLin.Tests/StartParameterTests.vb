@@ -23,7 +23,7 @@ Public Class StartParameterTests
         ResetProgramState()
         folder = NewTempFolder()
         ' A message box would wait for a click: any that opens is closed, and the test fails.
-        AddHandler boxWatch.Tick, AddressOf CloseMessageBoxes
+        AddHandler boxWatch.Tick, Sub() CloseMessageBoxes(boxes)
         boxWatch.Start()
     End Sub
 
@@ -247,13 +247,6 @@ Public Class StartParameterTests
     Private Function Invoke(name As String, ParamArray args As Object()) As Object
         Return GetType(FormFirst).GetMethod(name, Flags).Invoke(form, args)
     End Function
-
-    Private Sub CloseMessageBoxes(sender As Object, e As EventArgs)
-        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
-            boxes.Add(CStr(box.GetType().GetField("msgbox_text", Flags)?.GetValue(box)))
-            box.Close()
-        Next
-    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         boxWatch.Dispose()
