@@ -213,7 +213,6 @@ Partial Public Class FormFirst
                 Dim startColumnIndex As Integer = dgv.CurrentCell.ColumnIndex
                 Dim startRowIndex As Integer = dgv.CurrentCell.RowIndex
                 Dim numCols As Integer = dgv.Columns.Count
-                Dim numRows As Integer = dgv.Rows.Count
 
                 ' Clipboard text is split into rows on CRLF and into columns on tabs, starting at
                 ' the current cell. For example, "a<Tab>b<CRLF>c" pasted at column 1, row 0 puts a
@@ -221,8 +220,6 @@ Partial Public Class FormFirst
                 ' dropped.
                 For Each row As String In clpBoard.Split(New String() {vbCrLf}, StringSplitOptions.None)
                     Dim columnIx As Integer = startColumnIndex
-                    ' Mono's own add for the new row breaks the moves below; its item is added first.
-                    If dgv.Rows(startRowIndex).IsNewRow Then dgv.DataSource.AddNew()
                     For Each value As String In row.Split(New Char() {CChar(vbTab)}, StringSplitOptions.None)
                         If columnIx >= numCols Then Exit For
 
@@ -237,7 +234,8 @@ Partial Public Class FormFirst
                     Next
 
                     startRowIndex += 1
-                    If startRowIndex >= numRows Then Exit For
+                    ' Read after each row: moving into the new row adds an item (NewRow_CellEnter).
+                    If startRowIndex >= dgv.Rows.Count Then Exit For
 
                 Next
 

@@ -35,6 +35,9 @@ Partial Public Class FormFirst
             AddHandler DgvAscHeaderTraces.RowsAdded, AddressOf Dgv_RowsAdded
             AddHandler DgvXlHeaderTraces.RowsAdded, AddressOf Dgv_RowsAdded
             AddHandler DgvXlGeneralTraces.RowsAdded, AddressOf Dgv_RowsAdded
+            ' Mono raises no RowsAdded for the rows of a new data source.
+            AddHandler DgvAscHeaderTraces.DataSourceChanged, Sub() SetTlpCellHeight(DgvAscHeaderTraces)
+            AddHandler DgvXlHeaderTraces.DataSourceChanged, Sub() SetTlpCellHeight(DgvXlHeaderTraces)
             'Rows removed
             AddHandler DgvAscHeaderTraces.RowsRemoved, AddressOf Dgv_RowsRemoved
             AddHandler DgvXlHeaderTraces.RowsRemoved, AddressOf Dgv_RowsRemoved

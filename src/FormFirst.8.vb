@@ -31,17 +31,6 @@ Partial Public Class FormFirst
             Dim isFirstColumn As Boolean? = dgv.CurrentCell?.ColumnIndex = 0
             If Not isFirstColumn.HasValue OrElse isFirstColumn.GetValueOrDefault Then
                 If (dgv.CurrentCell?.RowIndex > -1) AndAlso isFirstColumn.HasValue Then
-                    ' Mono adds the new row's item only after this event, through an EndEdit that
-                    ' enters it again without end; the item is added here, the new row held back
-                    ' meanwhile, and editing goes on in its row.
-                    If dgv.CurrentRow.IsNewRow Then
-                        dgv.CurrentCell = Nothing
-                        dgv.AllowUserToAddRows = False
-                        AsciiReport.OutputValues.AscValue.Add(New Asc_Values)
-                        dgv.AllowUserToAddRows = True
-                        dgv.CurrentCell = dgv(0, dgv.NewRowIndex - 1)
-                        Exit Sub
-                    End If
                     dgv.BeginEdit(False)
                     ' Mono's combo editor opens on the list's last position, not the cell's value.
                     CType(dgv.EditingControl, ComboBox).SelectedItem = dgv.CurrentCell.Value
@@ -56,6 +45,33 @@ Partial Public Class FormFirst
             End If
         Catch ex As Exception
             ex.WriteErrorMessage(True, "DgvAsciiValues_CurrentCellChanged", MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Mono adds the new row's item itself (AddNew) when the current cell enters the new row of a
+    ''' grid bound to a list, and its add re-enters the grid without end or cancels the item typed
+    ''' there at the next move. Entering the new row of the output-columns or a header-field grid
+    ''' adds the item here instead, the new row held back meanwhile, and editing goes on in the
+    ''' item's row. CellEnter still names the new row when Mono has already moved the current cell
+    ''' to the binding's position.
+    ''' </summary>
+    Private Sub NewRow_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles DgvAsciiValues.CellEnter, DgvAscHeaderTraces.CellEnter, DgvXlHeaderTraces.CellEnter
+        Try
+            Dim dgv As DataGridView = DirectCast(sender, DataGridView)
+            If e.RowIndex <> dgv.NewRowIndex Then Exit Sub
+            dgv.CurrentCell = Nothing
+            dgv.AllowUserToAddRows = False
+            With dgv.BindingContext(dgv.DataSource)
+                .AddNew()
+                .EndCurrentEdit()
+            End With
+            dgv.AllowUserToAddRows = True
+            dgv.CurrentCell = dgv(e.ColumnIndex, dgv.NewRowIndex - 1)
+            ' Mono raises no RowsAdded for the item's row or the new row.
+            SetTlpCellHeight(dgv)
+        Catch ex As Exception
+            ex.WriteErrorMessage(True, NameOf(NewRow_CellEnter), MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -260,6 +260,8 @@ Module Mdl_DataGrid
             Dim content As Integer = If(dgv.ColumnHeadersVisible, dgv.ColumnHeadersHeight, 0) +
                                      dgv.Rows.GetRowsHeight(DataGridViewElementStates.Visible)
             Dim height As Integer = CInt(content * factor) + 2 + dgv.Margin.Vertical
+            ' A grid sized before RecolorThemes keeps its designed height here.
+            If Val(dgv.Tag) <= 0 Then dgv.Tag = style.Height
             height = Math.Max(height, CInt(Val(dgv.Tag)))
 
             If tlp.Name = "TlpSettings" AndAlso SettingsRowsSize IsNot Nothing AndAlso row < SettingsRowsSize.Count Then

@@ -171,13 +171,16 @@ Public Class SettingsPageTests
     End Sub
 
     ''' <summary>
-    ''' A saved ASCII design with the header field K1001, which the settings name, so the page
-    ''' starts with it.
+    ''' A saved ASCII design with the header field K1001 and two output columns, which the settings
+    ''' name, so the page starts with it.
     ''' </summary>
     Private Shared Function SettingsWithAsciiDesign() As String
         Dim folder = NewTempFolder()
         Dim design As New AsciiDesign With {.ConfigType = ConfigType.ASCII}
         design.HeaderTraceFields.eg.Add(New Asc_Header With {.Name = "K1001", .Description = "Part"})
+        For Each column In DescriptAscReportDesign().Values.Take(2)
+            design.OutputValues.AscValue.Add(New Asc_Values With {.ID = column})
+        Next
         Dim designFile = Path.Combine(folder, "design.json")
         JsonHandling.WriteJsonFile(designFile, design)
         Dim settings = JsonHandling.GetAppSettings(Nothing, True)
@@ -198,16 +201,47 @@ Public Class SettingsPageTests
         grid.EndEdit()
         Assert.Equal("Part name", AsciiReport.HeaderTraceFields.eg(0).Description)
 
-        Clipboard.SetText("K1004" & vbTab & "Number")
-        grid.CurrentCell = grid(0, 0)
-        Run(form, "DgvHeaderTraces_KeyDown", grid, New KeyEventArgs(Keys.Control Or Keys.V))
-        Assert.Equal({"K1004", "Number"}, {AsciiReport.HeaderTraceFields.eg(0).Name, AsciiReport.HeaderTraceFields.eg(0).Description})
+        Clipboard.SetText("K1004" & vbTab & "Number" & vbCrLf & "K1005" & vbTab & "Order" & vbCrLf & "K1006" & vbTab & "Date")
+        ClickCell(grid, 0, grid.NewRowIndex, MouseButtons.Right)
+        Dim menu = OpenHeaderMenu()
+        Run(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(menu.Items(1)))
+        Assert.Equal({"K1001", "K1004", "K1005", "K1006"}, AsciiReport.HeaderTraceFields.eg.Select(Function(h) h.Name))
+        Assert.Equal("Date", AsciiReport.HeaderTraceFields.eg(3).Description)
 
         Run(form, "DgvHeaderTraces_CellMouseUp", grid, New DataGridViewCellMouseEventArgs(0, 0, 0, 0, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)))
-        Dim menu = OpenHeaderMenu()
+        menu = OpenHeaderMenu()
         Assert.Equal({LangString("RMC_Copy"), LangString("RMC_Paste"), LangString("RMC_DeleteRow")}, menu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
         Run(menu, "OnItemClicked", New ToolStripItemClickedEventArgs(menu.Items(2)))
-        Assert.Empty(AsciiReport.HeaderTraceFields.eg)
+        Assert.Equal({"K1004", "K1005", "K1006"}, AsciiReport.HeaderTraceFields.eg.Select(Function(h) h.Name))
+    End Sub
+
+    ''' <summary>
+    ''' A name typed into a header grid's new row stays a header field when another cell is clicked.
+    ''' </summary>
+    <Fact>
+    Public Sub HeaderFieldTypedIntoTheNewRowIsKept()
+        Dim form = ShowSettingsPage(SettingsWithAsciiDesign())
+        Dim grid = form.DgvAscHeaderTraces
+
+        ClickCell(grid, 0, grid.NewRowIndex)
+        For Each c In "K1002"
+            Run(grid, "WndProc", Message.Create(grid.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero))
+        Next
+        ClickCell(grid, 1, 0)
+
+        Assert.Equal({"K1001", "K1002"}, AsciiReport.HeaderTraceFields.eg.Select(Function(h) h.Name))
+    End Sub
+
+    ''' <summary>
+    ''' A click through the grid's own mouse handling (its button-down and button-up messages) in
+    ''' the middle of a cell.
+    ''' </summary>
+    Private Shared Sub ClickCell(grid As DataGridView, column As Integer, row As Integer, Optional button As MouseButtons = MouseButtons.Left)
+        Dim cell = grid.GetCellDisplayRectangle(column, row, False)
+        Dim position As New IntPtr(((cell.Y + cell.Height \ 2) << 16) Or (cell.X + cell.Width \ 2))
+        Dim down As Integer = If(button = MouseButtons.Left, &H201, &H204)
+        Run(grid, "WndProc", Message.Create(grid.Handle, down, New IntPtr(If(button = MouseButtons.Left, 1, 2)), position))
+        Run(grid, "WndProc", Message.Create(grid.Handle, down + 1, IntPtr.Zero, position))
     End Sub
 
     ''' <summary>
@@ -233,21 +267,22 @@ Public Class SettingsPageTests
     End Sub
 
     ''' <summary>
-    ''' Entering the new row opens the column list; the item picked there is a column of the design.
+    ''' A click on the new row opens the column list; the item picked there is one more column of
+    ''' the design. The loaded design's binding stands on its first column, not its last.
     ''' </summary>
     <Fact>
     Public Sub OutputColumnIsAddedThroughTheGridsColumnList()
-        Dim form = ShowSettingsPage()
+        Dim form = ShowSettingsPage(SettingsWithAsciiDesign())
         Dim grid = form.DgvAsciiValues
-        Dim column = DescriptAscReportDesign().Values(3)
+        Dim columns = DescriptAscReportDesign().Values
 
-        grid.CurrentCell = grid(0, grid.NewRowIndex)
+        ClickCell(grid, 0, grid.NewRowIndex)
         Dim list = CType(grid.EditingControl, DataGridViewComboBoxEditingControl)
         Assert.True(list.DroppedDown)
-        list.SelectedItem = column
-        grid.EndEdit()
+        list.SelectedItem = columns(3)
+        ClickCell(grid, 0, 0)
 
-        Assert.Equal(column, AsciiReport.OutputValues.AscValue.Single().ID)
+        Assert.Equal({columns(0), columns(1), columns(3)}, AsciiReport.OutputValues.AscValue.Select(Function(v) v.ID))
     End Sub
 
     <Fact>
