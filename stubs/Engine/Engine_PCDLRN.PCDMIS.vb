@@ -128,6 +128,9 @@ Namespace Engine_PCDLRN
                 ElseIf item.Measured < lower Then
                     item.OutOfTol = item.Measured - lower
                 End If
+                ' When the part program shows minus tolerances as negative, an FCF size command hands
+                ' its minus tolerance with the other sign (0.1 for -0.1); its out of tolerance stays as above.
+                If item.IsFCFCommand AndAlso New Application().ActivePartProgram?.PartProgramSettings.MinusTolerancesShowNegative = True Then item.LTol *= -1
                 rows.Add(item)
             Next
             Return rows

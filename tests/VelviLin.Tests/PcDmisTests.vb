@@ -166,6 +166,23 @@ DIMENSION ID=LOC1 DIM_TYPE=LOCATION AXIS=X NOMINAL=10 MEASURED=10.02 PLUS_TOL=0.
         End Using
     End Sub
 
+    ' With minus tolerances shown as negative, an FCF size command is classed as a dimension is:
+    ' 10.02 for 10 +0.05/-0.05 is good (class 1), 9.9 lies 0.05 below its lower limit (class 3).
+    <Fact>
+    Public Sub FcfSizeCommandWithMinusTolerancesShownNegativeGivesTheToleranceClass()
+        OpenPartProgram("PART_HEADER PARTNAME=Plate MINUSTOLERANCESSHOWNEGATIVE=1
+ASME_SIZE_COMMAND ID=SIZE1 DIM_TYPE=DIAMETER AXIS=D NOMINAL=10 MEASURED=10.02 PLUS_TOL=0.05 MINUS_TOL=-0.05
+ASME_SIZE_COMMAND ID=SIZE2 DIM_TYPE=DIAMETER AXIS=D NOMINAL=10 MEASURED=9.9 PLUS_TOL=0.05 MINUS_TOL=-0.05
+")
+        Using form As New FormFirst
+            LeftClick(form.PbImportPcd)
+
+            Dim chars = AllDimensions(0).Characteristics
+            Assert.Equal({0, -0.05}, chars.Select(Function(c) Math.Round(c.OOT, 9)))
+            Assert.Equal({1, 3}, chars.Select(Function(c) c.Quantity))
+        End Using
+    End Sub
+
     ' After an execution, mode 1 reads what it ran: each pass, not the unmarked one.
     <Fact>
     Public Sub ImportInExecutedModeReadsTheLastExecution()
