@@ -150,30 +150,19 @@ DIMENSION ID=LOC4 DIM_TYPE=LOCATION FEATURE=CIR4 AXIS=Z NOMINAL=0 MEASURED=0.002
         End Using
     End Sub
 
-    ' The minus tolerance comes with its sign: 10.02 for 10 +0.1/-0.1 is good (class 1), 4.85 for
-    ' 5 +0.1/-0.1 lies 0.05 below its lower limit (class 3).
-    <Fact>
-    Public Sub SignedMinusToleranceGivesTheToleranceClass()
-        OpenPartProgram("PART_HEADER PARTNAME=Plate
+    ' The minus tolerance comes with its sign, for a dimension and, with minus tolerances shown as
+    ' negative, for an FCF size command: 10.02 for 10 +0.1/-0.1 (or +0.05/-0.05) is good (class 1),
+    ' 4.85 for 5 +0.1/-0.1 and 9.9 for 10 +0.05/-0.05 lie 0.05 below their lower limit (class 3).
+    <Theory>
+    <InlineData("PART_HEADER PARTNAME=Plate
 DIMENSION ID=LOC1 DIM_TYPE=LOCATION AXIS=X NOMINAL=10 MEASURED=10.02 PLUS_TOL=0.1 MINUS_TOL=-0.1 AXIS=Y NOMINAL=5 MEASURED=4.85 PLUS_TOL=0.1 MINUS_TOL=-0.1
-")
-        Using form As New FormFirst
-            LeftClick(form.PbImportPcd)
-
-            Dim chars = AllDimensions(0).Characteristics
-            Assert.Equal({0, -0.05}, chars.Select(Function(c) Math.Round(c.OOT, 9)))
-            Assert.Equal({1, 3}, chars.Select(Function(c) c.Quantity))
-        End Using
-    End Sub
-
-    ' With minus tolerances shown as negative, an FCF size command is classed as a dimension is:
-    ' 10.02 for 10 +0.05/-0.05 is good (class 1), 9.9 lies 0.05 below its lower limit (class 3).
-    <Fact>
-    Public Sub FcfSizeCommandWithMinusTolerancesShownNegativeGivesTheToleranceClass()
-        OpenPartProgram("PART_HEADER PARTNAME=Plate MINUSTOLERANCESSHOWNEGATIVE=1
+")>
+    <InlineData("PART_HEADER PARTNAME=Plate MINUSTOLERANCESSHOWNEGATIVE=1
 ASME_SIZE_COMMAND ID=SIZE1 DIM_TYPE=DIAMETER AXIS=D NOMINAL=10 MEASURED=10.02 PLUS_TOL=0.05 MINUS_TOL=-0.05
 ASME_SIZE_COMMAND ID=SIZE2 DIM_TYPE=DIAMETER AXIS=D NOMINAL=10 MEASURED=9.9 PLUS_TOL=0.05 MINUS_TOL=-0.05
-")
+")>
+    Public Sub SignedMinusToleranceGivesTheToleranceClass(partProgram As String)
+        OpenPartProgram(partProgram)
         Using form As New FormFirst
             LeftClick(form.PbImportPcd)
 
