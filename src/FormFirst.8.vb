@@ -26,6 +26,10 @@ Partial Public Class FormFirst
     Private Sub DgvAsciiValues_CurrentCellChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DgvAsciiValues.CurrentCellChanged
         Try
             Dim dgv As DataGridView = DirectCast(sender, DataGridView)
+            ' An item added for the new row and left with no pick goes again once its row is left.
+            Dim values = AsciiReport?.OutputValues?.AscValue
+            Dim unpicked = values?.Where(Function(v, i) String.IsNullOrEmpty(v.ID) AndAlso i <> dgv.CurrentCellAddress.Y).ToList
+            unpicked?.ForEach(Sub(v) values.Remove(v))
             ' The null-conditional comparison gives Nothing, not False, when there is no current
             ' cell. The outer If then passes, but the inner HasValue test stops any action.
             Dim isFirstColumn As Boolean? = dgv.CurrentCell?.ColumnIndex = 0
@@ -46,6 +50,14 @@ Partial Public Class FormFirst
         Catch ex As Exception
             ex.WriteErrorMessage(True, "DgvAsciiValues_CurrentCellChanged", MessageBoxIcon.Error)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Mono keeps the current cell when the grid loses the focus; clearing it leaves the row, so an
+    ''' item added for the new row and not picked goes (see above).
+    ''' </summary>
+    Private Sub DgvAsciiValues_Leave(sender As Object, e As EventArgs) Handles DgvAsciiValues.Leave
+        DgvAsciiValues.CurrentCell = Nothing
     End Sub
 
     ''' <summary>

@@ -268,7 +268,8 @@ Public Class SettingsPageTests
 
     ''' <summary>
     ''' A click on the new row opens the column list; the item picked there is one more column of
-    ''' the design. The loaded design's binding stands on its first column, not its last.
+    ''' the design, and none is added when the new row is left with no pick. The loaded design's
+    ''' binding stands on its first column, not its last.
     ''' </summary>
     <Fact>
     Public Sub OutputColumnIsAddedThroughTheGridsColumnList()
@@ -281,6 +282,8 @@ Public Class SettingsPageTests
         Assert.True(list.DroppedDown)
         list.SelectedItem = columns(3)
         ClickCell(grid, 0, 0)
+        ClickCell(grid, 0, grid.NewRowIndex)
+        ClickCell(grid, 0, 1)
 
         Assert.Equal({columns(0), columns(1), columns(3)}, AsciiReport.OutputValues.AscValue.Select(Function(v) v.ID))
     End Sub
