@@ -155,10 +155,8 @@ Public Class AsciiExport
 
                 'build traces
                 With charList
-                    ' When AsciiTraces is Nothing, ?.Count yields Nothing, the comparison and Not
-                    ' stay Nothing, and If treats that as False. GetAsciiTraces therefore runs
-                    ' only for an existing, empty list.
-                    If Not .AsciiTraces?.Count > 0 Then
+                    ' GetAsciiTraces runs when AsciiTraces is Nothing or an empty list.
+                    If .AsciiTraces Is Nothing OrElse .AsciiTraces.Count = 0 Then
                         GetAsciiTraces()
                     End If
                 End With
@@ -185,9 +183,11 @@ Public Class AsciiExport
                 Dim OutputListData As New List(Of String)
 
                 'GETTING DATA TO BUILD OUTPUT LIST
-                For Each Itm In AsciiReport?.OutputValues?.AscValue
-                    OutputListData.Add(Itm.ID)
-                Next
+                If AsciiReport?.OutputValues?.AscValue IsNot Nothing Then
+                    For Each Itm In AsciiReport.OutputValues.AscValue
+                        OutputListData.Add(Itm.ID)
+                    Next
+                End If
 
                 If OutputListData.Count > 0 Then
                     'Joining the output list records in a single row, divided by the separator
@@ -314,6 +314,7 @@ Public Class AsciiExport
             UpdateStatusLabel(reason, tssl, True)
             ex.ShowErrorMessage(reason, False)
         Catch ex As IOException
+            ExportResults.Last.Message = String.Concat(ex.Message, "").Replace(vbCrLf, "; ")
             UpdateStatusLabel(String.Concat(ex.Message, " <", _myFile, ">").Replace(vbCrLf, "; "), tssl, True)
         Catch ex As Exception
             WriteErrorMessage(ex, True, "ExportAsciiFile", MessageBoxIcon.Hand)
