@@ -143,7 +143,7 @@ Module Mdl_ConvertCfgToJson
                         End With
                     End If
                     zeile = 7
-                    If myConfig(zeile - 1).ToUpper <> con Then
+                    If myConfig(zeile).ToUpper <> con Then
                         With myExcelDesign.Report(10) 'Uhrzeit
                             .Use = True
                             .Column = myConfig(zeile)
@@ -153,7 +153,7 @@ Module Mdl_ConvertCfgToJson
 
                     'Neu: Datum Row, Uhrzeit Column
                     zeile = 7
-                    If myConfig(zeile - 1).ToUpper <> con Then
+                    If myConfig(zeile).ToUpper <> con Then
                         With myExcelDesign.Report(6) 'Datum
                             .Use = True
                             .Column = myConfig(zeile)
@@ -253,12 +253,12 @@ Module Mdl_ConvertCfgToJson
                         .Use = True
                         If myReportFormat = "ROW" Then
                             .Column = myConfig(zeile)
-                            If myConfig(zeile + 1) <> con Then .Column = String.Join(",", .Column, myConfig(zeile + 1))
-                            If myConfig(zeile + 2) <> con Then .Column = String.Join(",", .Column, myConfig(zeile + 2))
+                            If myConfig(zeile + 1).ToUpper <> con Then .Column = String.Join(",", .Column, myConfig(zeile + 1))
+                            If myConfig(zeile + 2).ToUpper <> con Then .Column = String.Join(",", .Column, myConfig(zeile + 2))
                         Else
                             .Row = myConfig(zeile)
-                            If myConfig(zeile + 1) <> con Then .Row = String.Join(",", .Row, myConfig(zeile + 1))
-                            If myConfig(zeile + 2) <> con Then .Row = String.Join(",", .Row, myConfig(zeile + 2))
+                            If myConfig(zeile + 1).ToUpper <> con Then .Row = String.Join(",", .Row, myConfig(zeile + 1))
+                            If myConfig(zeile + 2).ToUpper <> con Then .Row = String.Join(",", .Row, myConfig(zeile + 2))
                         End If
                     End If
                 End With
@@ -270,12 +270,12 @@ Module Mdl_ConvertCfgToJson
                         .Use = True
                         If myReportFormat = "ROW" Then
                             .Column = myConfig(zeile)
-                            If myConfig(zeile + 1) <> con Then .Column = String.Join(",", .Column, myConfig(zeile + 1))
-                            If myConfig(zeile + 2) <> con Then .Column = String.Join(",", .Column, myConfig(zeile + 2))
+                            If myConfig(zeile + 1).ToUpper <> con Then .Column = String.Join(",", .Column, myConfig(zeile + 1))
+                            If myConfig(zeile + 2).ToUpper <> con Then .Column = String.Join(",", .Column, myConfig(zeile + 2))
                         Else
                             .Row = myConfig(zeile)
-                            If myConfig(zeile + 1) <> con Then .Row = String.Join(",", .Row, myConfig(zeile + 1))
-                            If myConfig(zeile + 2) <> con Then .Row = String.Join(",", .Row, myConfig(zeile + 2))
+                            If myConfig(zeile + 1).ToUpper <> con Then .Row = String.Join(",", .Row, myConfig(zeile + 1))
+                            If myConfig(zeile + 2).ToUpper <> con Then .Row = String.Join(",", .Row, myConfig(zeile + 2))
                         End If
                     End If
                 End With
