@@ -170,8 +170,8 @@ Module Mdl_ConvertCfgToJson
             End With
           End If
           iIn = 7 : iStart = iIn
-          ' The test reads Lines(6), while the value comes from Lines(7).
-          If Lines(iStart - 1).ToUpper <> cTarget Then
+          ' The test and the value both read Lines(7).
+          If Lines(iStart).ToUpper <> cTarget Then
             With Layout.Report(11)
               .Use = True
               .Column = Lines(iStart)
@@ -181,7 +181,7 @@ Module Mdl_ConvertCfgToJson
           ' Row format swaps the two targets: report 7 takes the single Lines(7) as its column,
           ' and report 11 gets the joined range as its row.
           iIn = 7 : iStart = iIn
-          If Lines(iStart - 1).ToUpper <> cTarget Then
+          If Lines(iStart).ToUpper <> cTarget Then
             With Layout.Report(7)
               .Use = True
               .Column = Lines(iStart)
@@ -281,14 +281,14 @@ Module Mdl_ConvertCfgToJson
             .Use = True
             If ReportFormat = XlDirection.Column Then
               .Column = Lines(iStart)
-              ' The follow-up lines are compared without upper-casing, so only the exact spelling
-              ' NOTUSED drops them. For example, B, C, NOTUSED gives "B,C".
-              If Lines(iStart + 1) <> cTarget Then .Column = String.Join(",", .Column, Lines(iStart + 1))
-              If Lines(iStart + 2) <> cTarget Then .Column = String.Join(",", .Column, Lines(iStart + 2))
+              ' The follow-up lines are compared upper-cased too, so NOTUSED in any case drops them.
+              ' For example, B, C, NOTUSED gives "B,C".
+              If Lines(iStart + 1).ToUpper <> cTarget Then .Column = String.Join(",", .Column, Lines(iStart + 1))
+              If Lines(iStart + 2).ToUpper <> cTarget Then .Column = String.Join(",", .Column, Lines(iStart + 2))
             Else
               .Row = Lines(iStart)
-              If Lines(iStart + 1) <> cTarget Then .Row = String.Join(",", .Row, Lines(iStart + 1))
-              If Lines(iStart + 2) <> cTarget Then .Row = String.Join(",", .Row, Lines(iStart + 2))
+              If Lines(iStart + 1).ToUpper <> cTarget Then .Row = String.Join(",", .Row, Lines(iStart + 1))
+              If Lines(iStart + 2).ToUpper <> cTarget Then .Row = String.Join(",", .Row, Lines(iStart + 2))
             End If
           End If
         End With
@@ -301,12 +301,12 @@ Module Mdl_ConvertCfgToJson
             If ReportFormat = XlDirection.Column Then
               .Column = Lines(iStart)
               ' This is the same three-line comma join as above, read from Lines(18) to Lines(20).
-              If Lines(iStart + 1) <> cTarget Then .Column = String.Join(",", .Column, Lines(iStart + 1))
-              If Lines(iStart + 2) <> cTarget Then .Column = String.Join(",", .Column, Lines(iStart + 2))
+              If Lines(iStart + 1).ToUpper <> cTarget Then .Column = String.Join(",", .Column, Lines(iStart + 1))
+              If Lines(iStart + 2).ToUpper <> cTarget Then .Column = String.Join(",", .Column, Lines(iStart + 2))
             Else
               .Row = Lines(iStart)
-              If Lines(iStart + 1) <> cTarget Then .Row = String.Join(",", .Row, Lines(iStart + 1))
-              If Lines(iStart + 2) <> cTarget Then .Row = String.Join(",", .Row, Lines(iStart + 2))
+              If Lines(iStart + 1).ToUpper <> cTarget Then .Row = String.Join(",", .Row, Lines(iStart + 1))
+              If Lines(iStart + 2).ToUpper <> cTarget Then .Row = String.Join(",", .Row, Lines(iStart + 2))
             End If
           End If
         End With
