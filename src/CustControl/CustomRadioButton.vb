@@ -141,7 +141,9 @@ Public Class CustomRadioButton : Inherits RadioButton
                         graph.DrawEllipse(borderPen, ButtonRect)
                         graph.FillEllipse(checkBrush, CheckRect)
                     ElseIf uncheckedSolidStyleField Then
-                        graph.FillEllipse(New SolidBrush(EColor), ButtonRect)
+                        Using solidBrush As SolidBrush = New SolidBrush(EColor)
+                            graph.FillEllipse(solidBrush, ButtonRect)
+                        End Using
                     Else
                         ' The same pen is recolored for the unchecked outline, so the 1.6 width is
                         ' identical in both states.
