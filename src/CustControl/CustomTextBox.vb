@@ -58,6 +58,7 @@ Public Class CustomTextBox : Inherits TextBox
         End Get
         Set(ByVal value As Int32)
             myBorderSize = value
+            Me.Refresh()
         End Set
     End Property
 
@@ -126,6 +127,7 @@ Public Class CustomTextBox : Inherits TextBox
                                 ' native paint left in that area.
                                 TextRenderer.DrawText(g, Hint, _font, _rec, SystemColors.GrayText, BackColor, TextFormatFlags.Default)
                             End Using
+                            _font.Dispose()
                         End If
                     End If
                 End If
