@@ -141,25 +141,37 @@ Public Class CustomToggleButton : Inherits CheckBox
                 'DRAW IN CHECKED STATE
 
                 If solidStyleField Then
-                    pEvent.Graphics.FillPath(New SolidBrush(_onBackColor1), GetFigurePath)
+                    Using br As New SolidBrush(_onBackColor1), pth As Drawing2D.GraphicsPath = GetFigurePath()
+                        pEvent.Graphics.FillPath(br, pth)
+                    End Using
                 Else
-                    pEvent.Graphics.DrawPath(New Pen(_OnBackColor, 2), GetFigurePath)
+                    Using pn As New Pen(_OnBackColor, 2), pth As Drawing2D.GraphicsPath = GetFigurePath()
+                        pEvent.Graphics.DrawPath(pn, pth)
+                    End Using
                 End If
 
                 ' The checked knob sits at the right, at X = Width - Height + 1. For example, 36 -
                 ' 18 + 1 = 19, so a 13-pixel knob ends at X 32.
-                pEvent.Graphics.FillEllipse(New SolidBrush(_onToggleColor), New Rectangle(Width - Height + 1, 2, ToggleSize, ToggleSize))
+                Using br As New SolidBrush(_onToggleColor)
+                    pEvent.Graphics.FillEllipse(br, New Rectangle(Width - Height + 1, 2, ToggleSize, ToggleSize))
+                End Using
             Case Else
                 'DRAW IN UNCHECKED STATE
 
                 If solidStyleField Then
-                    pEvent.Graphics.FillPath(New SolidBrush(_offBackColor1), GetFigurePath)
+                    Using br As New SolidBrush(_offBackColor1), pth As Drawing2D.GraphicsPath = GetFigurePath()
+                        pEvent.Graphics.FillPath(br, pth)
+                    End Using
                 Else
-                    pEvent.Graphics.DrawPath(New Pen(_offBackColor, 2), GetFigurePath)
+                    Using pn As New Pen(_offBackColor, 2), pth As Drawing2D.GraphicsPath = GetFigurePath()
+                        pEvent.Graphics.DrawPath(pn, pth)
+                    End Using
                 End If
 
                 ' The unchecked knob sits at the left, 2 pixels in from the left and top edges.
-                pEvent.Graphics.FillEllipse(New SolidBrush(_offToggleColor), New Rectangle(2, 2, ToggleSize, ToggleSize))
+                Using br As New SolidBrush(_offToggleColor)
+                    pEvent.Graphics.FillEllipse(br, New Rectangle(2, 2, ToggleSize, ToggleSize))
+                End Using
         End Select
     End Sub
 
