@@ -53,6 +53,7 @@ Public Class SearchBox
         Set(value As Integer)
 
             myBorderSize = value
+            Refresh()
 
         End Set
     End Property
@@ -108,7 +109,7 @@ Public Class SearchBox
             ' BorderSize 1 it starts 5 pixels right of and 2 below the client origin.
             If m.Msg = WM_PAINT AndAlso Not Focused AndAlso String.IsNullOrEmpty(Text) AndAlso Not String.IsNullOrEmpty(Hint) Then
 
-                Dim myFont As New Font(Font.FontFamily, Font.Size, FontStyle.Italic)
+                Using myFont As New Font(Font.FontFamily, Font.Size, FontStyle.Italic)
                 Dim myPosition As Point = ClientRectangle.Location
                 myPosition.X += 5
                 myPosition.Y += 2 * BorderSize
@@ -118,6 +119,7 @@ Public Class SearchBox
                 Using g As Graphics = CreateGraphics()
                     TextRenderer.DrawText(g, Hint, myFont, myTextRect, SystemColors.GrayText, BackColor, TextFormatFlags.Left)
                 End Using
+                End Using
             End If
 
             ' Runs on the first message of any kind after Image is set, and only once, since pb
@@ -125,6 +127,7 @@ Public Class SearchBox
             If pb Is Nothing AndAlso Image IsNot Nothing Then
                 pb = New PictureBox With {
                  .Margin = New Padding(2),
+                 .Size = New Size(Height - 6, Height - 6),
                  .BorderStyle = BorderStyle.None,
                  .Anchor = AnchorStyles.Right,
                  .Cursor = Cursors.Hand,
@@ -197,6 +200,7 @@ Public Class SearchBox
 
     <System.Diagnostics.DebuggerStepThrough()>
     Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+        MyBase.OnKeyDown(e)
         If e.KeyCode = Keys.Enter Then
             FormFirst.SearchCharacteristic()
         End If
@@ -208,6 +212,7 @@ Public Class SearchBox
         ' the now empty control so the hint shows again.
         Text = Nothing
         Hint = Hint
+        MyBase.OnLeave(e)
     End Sub
 
 #End Region
