@@ -66,8 +66,8 @@ Public Class XlOutFile
     Public Property UseCounter As Boolean
 
     Public Overrides Function ToString() As String
-        ' Joins with commas rather than Separator, and needs Name to be set.
-        Return $"{String.Join(",", Name)}"
+        ' Joins with commas rather than Separator; an unset Name gives an empty string.
+        Return $"{String.Join(",", If(Name, New List(Of String)))}"
     End Function
 
 End Class
