@@ -447,9 +447,13 @@ Partial Public Class FormFirst
                         AppSettings.Import = ImportType.PCD
                         Dim visible As Boolean = Pcd.App.Visible
                         Pcd.App.Visible = False
-                        ChangeCulture("en-US")
-                        PcdImport(StStripFirst)
-                        ChangeCulture(UICultureName)
+                        Try
+                            ChangeCulture("en-US")
+                            PcdImport(StStripFirst)
+                        Finally
+                            ChangeCulture(UICultureName)
+                            If Pcd.App IsNot Nothing Then Pcd.App.Visible = visible
+                        End Try
                         ' Or evaluates both operands. The header is filled when either the
                         ' comments list or the traces list exists.
                         If PcdComments IsNot Nothing Or PcdTraces IsNot Nothing Then
@@ -460,7 +464,7 @@ Partial Public Class FormFirst
                             ' matches the configured BookName, ignoring case. For example, a
                             ' BookName of "book" matches a trace named "BOOK". Later matches are
                             ' ignored.
-                            If generalFields?.BookName IsNot Nothing AndAlso PcdTraces.Count > 0 Then
+                            If generalFields?.BookName IsNot Nothing AndAlso PcdTraces IsNot Nothing AndAlso PcdTraces.Count > 0 Then
                                 For Each tr As ClsTrace In PcdTraces
                                     If tr.Name.Equals(generalFields.BookName, StringComparison.InvariantCultureIgnoreCase) Then
                                         AppStartParameter.ExcelFile = tr.Value
