@@ -47,18 +47,20 @@ Partial Public Class FormFirst
             ' Aktuelle Sprache setzen
             ChangeLanguage(My.Settings.UILanguage)
 
-            ' Dieser Code ist für den Designer erforderlich.
-            InitializeComponent()
-
         Catch ex As UnauthorizedAccessException
             ' A new TopMost form is the owner, so the message appears in front of other windows
             ' even though this form is not built yet.
-            MessageBox.Show(New Form With {.TopMost = True}, ex.Message, strErrHead, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using frmOwner As New Form With {.TopMost = True}
+                MessageBox.Show(frmOwner, ex.Message, strErrHead, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
             Exit Sub
 
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)
             Exit Sub
+        Finally
+            ' Dieser Code ist für den Designer erforderlich.
+            InitializeComponent()
         End Try
     End Sub
 
@@ -109,7 +111,9 @@ Partial Public Class FormFirst
             If Not File.Exists(AppInformations.LicenseOrLicenseRequestFile) Then
                 If WindowPcd() > 0 AndAlso Not EqualUserPrivileg(False) Then
                     strMessage = LangString("Msg_DiffUserPrivilegesCloseApp")
-                    MessageBox.Show(New Form With {.TopMost = True}, strMessage, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Using frmOwner As New Form With {.TopMost = True}
+                        MessageBox.Show(frmOwner, strMessage, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    End Using
                     Application.Exit()
                     Return
                 End If
@@ -343,14 +347,14 @@ Partial Public Class FormFirst
                         ' Vorlage auslesen
                         Select Case Path.GetExtension(StartParameter("ExcelConfig")).ToUpper
                             Case ".CFG"
-                                If Not File.Exists(StartParameter("ExcelConfig").Replace(".cfg", ".json")) Then
+                                If Not File.Exists(Path.ChangeExtension(StartParameter("ExcelConfig"), ".json")) Then
                                     ' altes Format und kein json-File ist vorhanden
                                     ExcelReport = CfgToJson.Convert(StartParameter("ExcelConfig"))
                                     ' The start parameter switches to the .json path only when the
                                     ' conversion produced report entries.
-                                    If ExcelReport.Report?.Count > 0 Then StartParameter("ExcelConfig") = StartParameter("ExcelConfig").Replace(".cfg", ".json")
+                                    If ExcelReport.Report?.Count > 0 Then StartParameter("ExcelConfig") = Path.ChangeExtension(StartParameter("ExcelConfig"), ".json")
                                 Else
-                                    StartParameter("ExcelConfig") = StartParameter("ExcelConfig").Replace(".cfg", ".json")
+                                    StartParameter("ExcelConfig") = Path.ChangeExtension(StartParameter("ExcelConfig"), ".json")
                                     ExcelReport = New ExcelDesign
                                 End If
                                 AppSettings.ExcelReportSetup.ExcelConfigFile = StartParameter("ExcelConfig")
@@ -499,10 +503,10 @@ Partial Public Class FormFirst
             Select Case InvokeRequired
                 Case bSwitch
                     Invoke(New Action(Sub()
-                                          ' Unlike ExportType, only the exact value "ASCII"
-                                          ' triggers an export here.
+                                          ' As in ExportType, "ASCI" is accepted as a spelling
+                                          ' of ASCII here.
                                           Select Case StartParameter("Export").ToUpper
-                                              Case "ASCII"
+                                              Case "ASCII", "ASCI"
                                                   FireAsciiExport(True)
                                               Case "EXCEL"
                                                   ExportExcel(StartParameter("ExcelFile"), True)
@@ -510,7 +514,7 @@ Partial Public Class FormFirst
                                       End Sub))
                 Case Else
                     Select Case StartParameter("Export").ToUpper
-                        Case "ASCII"
+                        Case "ASCII", "ASCI"
                             FireAsciiExport(True)
                         Case "EXCEL"
                             ExportExcel(StartParameter("ExcelFile"), True)
