@@ -374,12 +374,12 @@ Partial Public Class FormFirst
                     ' ExcelReport starts empty. Either way the setup then names the .json, e.g.
                     ' "Report.cfg" becomes "Report.json", and that is what FillDgvReportData
                     ' receives.
-                    If Not File.Exists(xlSetup.ExcelConfigFile.Replace(".cfg", ".json")) Then
+                    If Not File.Exists(Path.ChangeExtension(xlSetup.ExcelConfigFile, ".json")) Then
                         ExcelReport = Mdl_ConvertCfgToJson.Convert(xlSetup.ExcelConfigFile)
                     Else
                         ExcelReport = New ExcelDesign
                     End If
-                    xlSetup.ExcelConfigFile = xlSetup.ExcelConfigFile.Replace(".cfg", ".json")
+                    xlSetup.ExcelConfigFile = Path.ChangeExtension(xlSetup.ExcelConfigFile, ".json")
                 Case ".JSON"
                     ExcelReport = ReadJsonFile(Of ExcelDesign)(xlSetup.ExcelConfigFile)
             End Select
@@ -424,6 +424,10 @@ Partial Public Class FormFirst
             GetCollapsing()
         Catch ex As Exception
             WriteErrorMessage(ex)
+            RemoveHandler CbLanguage.SelectedIndexChanged, AddressOf CbLanguage_SelectedIndexChanged
+            RemoveHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
+            AddHandler CbLanguage.SelectedIndexChanged, AddressOf CbLanguage_SelectedIndexChanged
+            AddHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
         End Try
     End Sub
 
