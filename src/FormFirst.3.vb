@@ -68,16 +68,21 @@ Partial Public Class FormFirst
 
             ChangeLanguage(My.Settings.UILanguage)
 
-            InitializeComponent()
-
         Catch ex1 As UnauthorizedAccessException
             ' A new topmost window owns the box so the error is not hidden behind other windows
             ' while this form is still being built.
-            MessageBox.Show(New Form With {.TopMost = True}, ex1.Message, StrPrName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, ex1.Message, StrPrName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
+            ' As when the folder cannot be created, End stops the whole application at once.
+            End
         Catch ex As Exception
             ' Every other failure is passed to WriteErrorMessage under the name ".ctor" with an
             ' error icon.
             WriteErrorMessage(ex, True, ".ctor", MessageBoxIcon.Error)
+        Finally
+            ' Also after a failure reported above, so that the form always has its controls.
+            InitializeComponent()
         End Try
 
     End Sub
