@@ -151,7 +151,7 @@ Partial Public Class FormFirst
                 dlgOpen.CheckFileExists = True
                 dlgOpen.RestoreDirectory = True
                 dlgOpen.Multiselect = False
-                dlgOpen.InitialDirectory = AppSettings.ASCII.AsciiConfigFile
+                dlgOpen.InitialDirectory = Path.GetDirectoryName(AppSettings.ASCII.AsciiConfigFile)
 
                 If dlgOpen.ShowDialog = DialogResult.OK Then
                     LoadAsciiConfig(dlgOpen.FileName, True)
@@ -190,9 +190,12 @@ Partial Public Class FormFirst
                 If loadedManual Then
                     sMsg = "ConfigType: " & AsciiReport.ConfigType & vbNewLine & LangString("Msg_WrongConfig")
                     UpdateStatusLabel(LangString("Msg_WrongConfig"), StatusFirst, True)
-                    MessageBox.Show(New Form With {.TopMost = True},
-                                    sMsg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Using owner As New Form With {.TopMost = True}
+                        MessageBox.Show(owner,
+                                        sMsg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    End Using
                 End If
+                AddHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
                 Exit Sub
             End If
 
@@ -343,6 +346,8 @@ Partial Public Class FormFirst
             If ExcelReport IsNot Nothing Then
                 CbFeatureFilterExcel.SelectedIndex = ExcelReport.FeatureFilter
                 TbInvXls.Text = ExcelReport.SkippedChar
+            Else
+                ExcelReport = New ExcelDesign
             End If
 
             ' A load counts as successful only when at least one Report entry was read.
@@ -361,16 +366,20 @@ Partial Public Class FormFirst
 
                     If loadedManual Then
                         sMsg = LangString("Msg_FileConvertError")
-                        MessageBox.Show(New Form With {.TopMost = True},
-                                        sMsg.Replace("{0}", convFile), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Using owner As New Form With {.TopMost = True}
+                            MessageBox.Show(owner,
+                                            sMsg.Replace("{0}", convFile), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        End Using
                     End If
                 Else
                     sMsg = "ConfigType: " & ExcelReport.ConfigType & vbNewLine & LangString("Msg_WrongConfig")
                     UpdateStatusLabel(LangString("Msg_WrongConfig"), StatusFirst, True)
 
                     If loadedManual Then
-                        MessageBox.Show(New Form With {.TopMost = True},
-                                        sMsg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Using owner As New Form With {.TopMost = True}
+                            MessageBox.Show(owner,
+                                            sMsg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        End Using
 
                         TbConfigFile.SelectAll()
                         TbConfigFile.Focus()
@@ -545,8 +554,10 @@ Partial Public Class FormFirst
                                 UpdateStatusLabel(msg, StatusFirst, True)
 
                                 msg = LangString("Msg_MissingConfig")
-                                MessageBox.Show(New Form With {.TopMost = True},
-                                                msg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                Using owner As New Form With {.TopMost = True}
+                                    MessageBox.Show(owner,
+                                                    msg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                End Using
                             Case Else
                                 '> 1 Filenames in combobox means that the user loaded more one file to convert
                                 If CbFileName.Items?.Count > 1 Then
