@@ -244,7 +244,7 @@ Partial Public Class FormFirst
                     If e.ColumnIndex < DgvSender.ColumnCount - 1 Then
                         DgvSender.Item(e.ColumnIndex + 1, e.RowIndex).Selected = True
 
-                        Dim CharIsSelected As Boolean = CType(DgvSender.Item(2, e.RowIndex).Value, Boolean)
+                        Dim CharIsSelected As Boolean = CType(DgvSender.Item(2, e.RowIndex).EditedFormattedValue, Boolean)
                         Dim Dimension As Integer = CInt(DgvSender.Rows(e.RowIndex).Cells(4).Value)
 
                         ' The tick from column 2 is written straight into the dimension chosen by
@@ -485,7 +485,8 @@ Partial Public Class FormFirst
 
             ' Button2 (No) is the default, so Enter does not reset. Cancel behaves like No. The
             ' new topmost owner keeps the box in front.
-            If MessageBox.Show(New Form With {.TopMost = True},
+            Using owner As New Form With {.TopMost = True}
+            If MessageBox.Show(owner,
                                MsgTxt,
                                FormTitle(False, False),
                                MessageBoxButtons.YesNoCancel,
@@ -496,6 +497,7 @@ Partial Public Class FormFirst
 
                 LoadSettings()
             End If
+            End Using
 
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)
@@ -559,13 +561,15 @@ Partial Public Class FormFirst
         If TbConfigFile.Text.Length > 3 Then
             Dim msgTxt As String = LangString("Msg_SwitchDesign")
 
-            If MessageBox.Show(New Form With {.TopMost = True},
+            Using owner As New Form With {.TopMost = True}
+            If MessageBox.Show(owner,
                                msgTxt,
                                FormTitle(False, False),
                                MessageBoxButtons.YesNoCancel,
                                MessageBoxIcon.Question) <> DialogResult.Yes Then
                 Exit Sub
             End If
+            End Using
         End If
 
         ' The data is recreated before the grid binds to it. FillDgvReportData("") then resets the
