@@ -271,7 +271,11 @@ Partial Public Class FormFirst
                             ' compared, and the PCD entries stay enabled.
                             If IO.File.Exists(AppInformations.LicenseOrLicenseRequestFile) Then
                                 samePrivileges = EqualUserPrivileg(False)
-                                If Not samePrivileges Then Call MessageBox.Show(New Form() With {.TopMost = True}, LangString("Msg_DiffUserPrivileges", False), FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                If Not samePrivileges Then
+                                    Using ownerForm As New Form() With {.TopMost = True}
+                                        Call MessageBox.Show(ownerForm, LangString("Msg_DiffUserPrivileges", False), FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                    End Using
+                                End If
                             End If
                         End If
                     End If
