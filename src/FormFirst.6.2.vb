@@ -113,7 +113,9 @@ Partial Public Class FormFirst
                     Dim dgc As DataGridViewCell = .Rows(e.RowIndex).Cells(e.ColumnIndex)
                     If dgc.ReadOnly Then
                         e.Paint(e.CellBounds, e.PaintParts)
-                        e.Graphics.DrawLine(New Pen(Color.Red, 1), New Point(e.CellBounds.Left, e.CellBounds.Bottom), New Point(e.CellBounds.Right, e.CellBounds.Top))
+                        Using redPen As New Pen(Color.Red, 1)
+                            e.Graphics.DrawLine(redPen, New Point(e.CellBounds.Left, e.CellBounds.Bottom), New Point(e.CellBounds.Right, e.CellBounds.Top))
+                        End Using
                         e.Handled = True
                     End If
                 End With
@@ -166,7 +168,11 @@ Partial Public Class FormFirst
             If cbo.SelectedIndex = curLanguageIndex Then Exit Sub
             Dim msg As String = LangString("Msg_ChangeLanguage")
             ' The owner is a new top-most form, so the question appears above other windows.
-            If MessageBox.Show(New Form With {.TopMost = True}, msg, FormTitle(False, False), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            Dim answer As DialogResult
+            Using ownerForm As New Form With {.TopMost = True}
+                answer = MessageBox.Show(ownerForm, msg, FormTitle(False, False), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            End Using
+            If answer = DialogResult.Yes Then
                 ChangeLanguage(cbo.SelectedIndex)
                 Dim rsx As ResourceManager
                 ' Index 0 uses the key without a suffix and later indexes append the index, so
@@ -348,7 +354,7 @@ Partial Public Class FormFirst
                 AppSettings.General.DecimalPlaces = cbo.SelectedIndex
                 Dim ctRows As Integer = DgvCharacteristics.RowCount
                 If ctRows > 0 Then
-                    Dim idxCh As Integer = DgvCharacteristics.CurrentRow.Index
+                    Dim idxCh As Integer = CInt(DgvCharacteristics.Item(4, DgvCharacteristics.CurrentRow.Index).Value)
                     DgvCharValuesFill(DgvCharacteristicProperties, idxCh)
                 End If
             End If
