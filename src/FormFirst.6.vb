@@ -19,8 +19,8 @@ Partial Public Class FormFirst
         Try
             ' Both handlers are detached while controls are filled, so that setting the language
             ' index and refilling the ASCII grid from code does not run their logic against
-            ' half-loaded state. They are attached again only after everything below has been
-            ' loaded.
+            ' half-loaded state. They are attached again after everything below has been
+            ' loaded, or in the Catch block if loading fails.
             RemoveHandler CbLanguage.SelectedIndexChanged, AddressOf CbLanguage_SelectedIndexChanged
             RemoveHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
 
@@ -225,19 +225,19 @@ Partial Public Class FormFirst
                 Else
                     If Not String.IsNullOrEmpty(.ExcelConfigFile) Then
                         ' The branch is chosen by the upper-case extension. A legacy .cfg is
-                        ' converted unless a .json file with the same name already exists, and the
-                        ' stored path is then switched to .json. For example, "part.cfg" becomes
-                        ' "part.json". The GoTo statements make only .json paths go through
-                        ' GetExcelReport; any other extension leaves ExcelReport as it was.
+                        ' converted unless a .json file with the same name already exists, in which
+                        ' case that file is read; the stored path is then switched to .json. For
+                        ' example, "part.cfg" becomes "part.json". The GoTo statements send only
+                        ' .json paths to the Read label; any other extension leaves ExcelReport as it was.
                         Select Case Path.GetExtension(.ExcelConfigFile).ToUpper
                             Case ".CFG"
                                 '-- Wenn noch nicht vorhanden. Konverter aufrufen:
-                                If Not File.Exists(.ExcelConfigFile.Replace(".cfg", ".json")) Then
+                                If Not File.Exists(Path.ChangeExtension(.ExcelConfigFile, ".json")) Then
                                     ExcelReport = Mdl_ConvertCfgToJson.Convert(AppSettings.EXCEL.ExcelConfigFile)
                                 Else
-                                    ExcelReport = New ExcelDesign
+                                    ExcelReport = GetExcelReport(Path.ChangeExtension(.ExcelConfigFile, ".json"))
                                 End If
-                                AppSettings.EXCEL.ExcelConfigFile = AppSettings.EXCEL.ExcelConfigFile.Replace(".cfg", ".json")
+                                AppSettings.EXCEL.ExcelConfigFile = Path.ChangeExtension(AppSettings.EXCEL.ExcelConfigFile, ".json")
                                 GoTo Skip
 
                             Case ".JSON"
@@ -326,6 +326,10 @@ Skip:
             End If
 
         Catch ex As Exception
+            RemoveHandler CbLanguage.SelectedIndexChanged, AddressOf CbLanguage_SelectedIndexChanged
+            RemoveHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
+            AddHandler CbLanguage.SelectedIndexChanged, AddressOf CbLanguage_SelectedIndexChanged
+            AddHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
             ' Any failure aborts the remaining loading steps and is reported under the method
             ' name.
             WriteErrorMessage(ex, True, "LoadSettings", MessageBoxIcon.Error)
@@ -376,25 +380,28 @@ Skip:
 
             RemoveHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
 
-            AsciiReport = GetAsciiReport(sFile)
+            Dim loadedReport = GetAsciiReport(sFile)
 
             ' This check depends on the ConfigType stamped when a config is saved. A non-manual
             ' load fails silently apart from the path reset.
-            If AsciiReport.ConfigType <> ConfigType.ASCII Then
+            If loadedReport.ConfigType <> ConfigType.ASCII Then
                 AppSettings.ASCII.AsciiConfigFile = "..."
 
                 If loadedManual Then
-                    ErrMsg = "ConfigType: " & AsciiReport.ConfigType.ToString & vbCrLf & LangString("Msg_WrongConfig", False)
+                    ErrMsg = "ConfigType: " & loadedReport.ConfigType.ToString & vbCrLf & LangString("Msg_WrongConfig", False)
                     UpdateStatusLabel(LangString("Msg_WrongConfig", False), StatusFirst, True)
 
                     ' A new TopMost form is used as the owner so the message box appears above
                     ' other windows.
-                    MessageBox.Show(New Form With {.TopMost = True}, ErrMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Using owner As New Form With {.TopMost = True}
+                        MessageBox.Show(owner, ErrMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    End Using
                 End If
 
                 Exit Sub
             End If
 
+            AsciiReport = loadedReport
             TbAsciiConfigFile.Text = sFile
             SetAscDataBindings()
 
@@ -424,10 +431,10 @@ Skip:
                 UpdateStatusLabel(ErrMsg.Replace("{0}", sFile), StatusFirst, False)
             End If
 
-            AddHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
-
         Catch ex As Exception
             WriteErrorMessage(ex, True, "LoadAsciiConfig", MessageBoxIcon.Error)
+        Finally
+            AddHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
         End Try
     End Sub
 
@@ -563,7 +570,9 @@ Skip:
                         UpdateStatusLabel(ErrMsg.Replace("{0}", sNewFile), StatusFirst, True)
                         If loadedManual Then
                             ErrMsg = LangString("Msg_FileConvertError", False)
-                            MessageBox.Show(New Form With {.TopMost = True}, ErrMsg.Replace("{0}", sNewFile), FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Using owner As New Form With {.TopMost = True}
+                                MessageBox.Show(owner, ErrMsg.Replace("{0}", sNewFile), FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            End Using
                         End If
                     Case Else
                         '-- Leere Report
@@ -579,7 +588,9 @@ Skip:
                         FillDgvReportData(sNewFile)
                         FillGeneralExcelTraces(XlTFSource)
                         If loadedManual Then
-                            MessageBox.Show(New Form With {.TopMost = True}, ErrMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Using owner As New Form With {.TopMost = True}
+                                MessageBox.Show(owner, ErrMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            End Using
                         End If
                 End Select
 
