@@ -95,7 +95,9 @@ Partial Public Class FormFirst
 
                             ' A new TopMost form is used as the owner so the error box opens above
                             ' other windows.
-                            MessageBox.Show(New Form With {.TopMost = True}, infoMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Using ownerForm As New Form With {.TopMost = True}
+                                MessageBox.Show(ownerForm, infoMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            End Using
                     End Select
 
                 End If
@@ -483,7 +485,7 @@ Partial Public Class FormFirst
                             Dim fullIdColIndex = .Columns("FullID").Index
                             Dim dimensionNumberColIndex = .Columns("DimNumber").Index
                             ' A row appears once for each matching cell, so one row can occur in
-                            ' results more than once.
+                            ' the query more than once.
                             Dim query = From row As DataGridViewRow In
                                 .Rows.Cast(Of DataGridViewRow)()
                                 From cell As DataGridViewCell In
@@ -491,7 +493,7 @@ Partial Public Class FormFirst
                                 Where cell.Value?.ToString.ToLower.StartsWith(TbSearch.Text.ToLower)
                                 Select row, cell
 
-                            Dim results As DataGridViewRow() = query.Select(Function(a) a.row).ToArray
+                            Dim results As DataGridViewRow() = query.Select(Function(a) a.row).Distinct.ToArray
 
                             If results.Length > 0 Then
                                 ' When results and showedItems have the same count, the cycle
