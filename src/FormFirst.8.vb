@@ -208,7 +208,10 @@ Partial Public Class FormFirst
         Try
             Const resFlag As String = "Msg_ResetSettings"
             Dim msg As String = LangString(resFlag, False)
-            Dim dgResult As DialogResult = MessageBox.Show(New Form With {.TopMost = True}, msg, FormTitle(True), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+            Dim dgResult As DialogResult
+            Using owner As New Form With {.TopMost = True}
+                dgResult = MessageBox.Show(owner, msg, FormTitle(True), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+            End Using
             If dgResult = DialogResult.Yes Then
                 AppSettings = JsonHandling.GetAppSettings(SettingsFile, True, 0)
                 LoadSettings()
@@ -267,7 +270,10 @@ Partial Public Class FormFirst
         If TbXlConfigFile.Text.Length > 3 Then
             Const resFlag As String = "Msg_SwitchDesign"
             Dim msg As String = LangString(resFlag, False)
-            Dim dgResult As DialogResult = MessageBox.Show(New Form With {.TopMost = True}, msg, FormTitle(True), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
+            Dim dgResult As DialogResult
+            Using owner As New Form With {.TopMost = True}
+                dgResult = MessageBox.Show(owner, msg, FormTitle(True), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
+            End Using
             If dgResult <> DialogResult.Yes Then Exit Sub
         End If
 
@@ -485,7 +491,9 @@ Partial Public Class FormFirst
             If e.ColumnIndex > 1 Then
                 If DgvReportData.Rows(e.RowIndex).Cells(e.ColumnIndex).ReadOnly Then
                     e.Paint(e.CellBounds, e.PaintParts)
-                    e.Graphics.DrawLine(New Pen(Color.Red, 1), New Point(e.CellBounds.Left, e.CellBounds.Bottom), New Point(e.CellBounds.Right, e.CellBounds.Top))
+                    Using redPen As New Pen(Color.Red, 1)
+                        e.Graphics.DrawLine(redPen, New Point(e.CellBounds.Left, e.CellBounds.Bottom), New Point(e.CellBounds.Right, e.CellBounds.Top))
+                    End Using
                     e.Handled = True
                 End If
             End If
@@ -511,7 +519,7 @@ Partial Public Class FormFirst
                     dgvCell.Value = shName.Substring(1)
                     shName = dgvCell.FormattedValue.ToString
                 End If
-                If Not pp2 AndAlso Not shName.EndsWith("*") Then
+                If Not pp2 AndAlso shName.Length > 0 AndAlso Not shName.EndsWith("*") Then
                     If CInt(ExcelReport.DesignType) <> 0 AndAlso shName.EndsWith("*") Then Exit Sub
                     dgvCell.Value = shName.Substring(0, shName.Length - 1)
                 End If
@@ -543,7 +551,10 @@ Partial Public Class FormFirst
                 Const resFlag As String = "Msg_ChangeLanguage"
 
                 Dim msg As String = LangString(resFlag, False)
-                Dim dgResult As DialogResult = MessageBox.Show(New Form With {.TopMost = True}, msg, FormTitle(True), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                Dim dgResult As DialogResult
+                Using owner As New Form With {.TopMost = True}
+                    dgResult = MessageBox.Show(owner, msg, FormTitle(True), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                End Using
                 If dgResult = DialogResult.Yes Then
                     ChangeLanguage(cbSender.SelectedIndex)
 
