@@ -34,19 +34,21 @@ Partial Public Class FormFirst
             Dim tempFile As String = sFile
             Select Case multiExport
                 Case True
-                    ' The combo box position i is used directly as the index into myDimensions.
-                    ' Both must hold the same parts in the same order. ImportData leaves parts
-                    ' without characteristics out of the combo box.
-                    For i = 0 To CbFileName.Items.Count - 1
-                        CbFileName.SelectedIndex = i
+                    ' The combo box position c is mapped to the index i in myDimensions, because
+                    ' ImportData leaves parts without characteristics out of the combo box.
+                    For c = 0 To CbFileName.Items.Count - 1
+                        CbFileName.SelectedIndex = c
+                        Dim i = PartIndexOfComboItem(c)
+                        ' The export reads myDimensions(ListIndex), so ListIndex is set to that part too.
+                        ListIndex = i
 
                         If myDimensions(i).ca?.Count > 0 Then
 
-                            ' When AsciiTraces is Nothing this nullable stays Nothing, Not Nothing
-                            ' is also Nothing, and If treats that as False. So GetExcelTraces runs
-                            ' only when the list exists but is empty.
+                            ' When AsciiTraces is Nothing this nullable stays Nothing, which
+                            ' GetValueOrDefault reads as False. So GetExcelTraces runs when the
+                            ' list is missing or empty.
                             Dim isTraceDataTable As Boolean? = myDimensions(i).AsciiTraces?.Count > 0
-                            If Not isTraceDataTable Then
+                            If Not isTraceDataTable.GetValueOrDefault() Then
                                 GetExcelTraces()
                             End If
                             Select Case ExcelReport.DesignType.ToUpper()
@@ -67,6 +69,7 @@ Partial Public Class FormFirst
                                     End If
 
                                 Case "XLDESIGN1"
+                                    exportResult = New Tuple(Of String, String, Boolean)(Nothing, Nothing, False)
                                     If PcdTraces?.Count > 0 Then
                                         Dim charNameStartValue = ExcelReport.TraceFields?.GeneralTraceFields?.SheetName
                                         Dim measNumber = ExcelReport.TraceFields?.GeneralTraceFields?.MeasNumber
@@ -79,8 +82,7 @@ Partial Public Class FormFirst
                                             ' 2.5 becomes 2.
                                             Dim measNumberIndex = CInt(Val(measNumberTrace?.Value_))
                                             ' Without a sheet-name trace nothing is exported. The
-                                            ' status below then reports whatever exportResult
-                                            ' still holds.
+                                            ' status below then reports the unwritten result.
                                             If nameTrace?.Name_ IsNot Nothing Then
                                                 exportResult = CreateExcelDataXD1(sFile, nameTrace.Value_, measNumberIndex, StStripFirst)
                                             End If
@@ -99,13 +101,14 @@ Partial Public Class FormFirst
                 Case Else
                     ' With no selection the index is -1. The lookup then throws and ends in the
                     ' general catch, which shows the error status.
-                    Dim nr = CbFileName.SelectedIndex
+                    Dim nr = PartIndexOfComboItem(CbFileName.SelectedIndex)
+                    ListIndex = nr
                     If myDimensions(nr).ca?.Count > 0 Then
 
-                        ' Same nullable rule as in the loop: GetExcelTraces runs only for an
-                        ' existing but empty AsciiTraces list, never when it is Nothing.
+                        ' Same nullable rule as in the loop: GetExcelTraces runs when the
+                        ' AsciiTraces list is missing or empty.
                         Dim isTraceDataTable As Boolean? = myDimensions(nr).AsciiTraces?.Count > 0
-                        If Not isTraceDataTable Then
+                        If Not isTraceDataTable.GetValueOrDefault() Then
                             GetExcelTraces()
                         End If
 
@@ -158,6 +161,18 @@ Partial Public Class FormFirst
             WriteErrorMessage(ex, True, Nothing)
         End Try
     End Sub
+
+    ' Returns the myDimensions index of the part shown at the given combo box position, or -1.
+    Private Function PartIndexOfComboItem(comboIndex As Integer) As Integer
+        Dim pos As Integer = -1
+        For i = 0 To myDimensions.Count - 1
+            If myDimensions(i).ca?.Count > 0 Then
+                pos += 1
+                If pos = comboIndex Then Return i
+            End If
+        Next
+        Return -1
+    End Function
 
     Private Sub UpdateStatus(ByVal xlFile As String, expo As Tuple(Of String, String, Boolean))
         Try
