@@ -37,14 +37,14 @@ Partial Public Class FormFirst
     End Sub
 
     ''' <summary>
-    ''' Only for PCD import, the comment of every characteristic in the first dimension list
-    ''' (AllDimensions(0)) is rebuilt through GetComment, so the multiline setting takes effect on
+    ''' Only for PCD import, the comment of every characteristic in the displayed dimension list
+    ''' (AllDimensions(ListIndex)) is rebuilt through GetComment, so the multiline setting takes effect on
     ''' data already loaded.
     ''' </summary>
     Private Sub ChbMultilineComments_CheckStateChanged(sender As Object, e As EventArgs) Handles ChbMultilineComments.CheckStateChanged
         Try
             If formIsLoaded AndAlso AppSettings.Import = ImportType.PCD Then
-                For Each charItem As Characteristic In AllDimensions(0).Characteristics
+                For Each charItem As Characteristic In AllDimensions(ListIndex).Characteristics
                     charItem.Comm = GetComment(charItem)
                 Next
 
@@ -81,8 +81,8 @@ Partial Public Class FormFirst
     Private Sub ChbInternalPosReporting_CheckStateChanged(sender As Object, e As EventArgs) Handles ChbInternalPosReporting.CheckStateChanged
         Try
             If formIsLoaded AndAlso AppSettings.Import = ImportType.PCD Then
-                ' Unlike the comment handler, this one works on the list at ListIndex and skips
-                ' the loop when there are no dimensions or the list is empty.
+                ' Unlike the comment handler, this one skips the loop when there are no
+                ' dimensions or the list is empty.
                 If AllDimensions IsNot Nothing AndAlso AllDimensions(ListIndex).Characteristics.Count > 0 Then
                     For Each charItem As Characteristic In AllDimensions(ListIndex).Characteristics
                         ' Each characteristic is adjusted in place for the internal position
@@ -187,9 +187,8 @@ Partial Public Class FormFirst
                 AppSettings.Advanced.DecimalPlaces = cb.SelectedIndex
                 Dim dgv As DataGridView = DgvCharacteristics
                 If dgv.RowCount > 0 Then
-                    ' This handler passes the grid row index directly, where the other handlers
-                    ' map it through SelectedCharIndex.
-                    Dim charIndex As Integer = dgv.CurrentRow.Index
+                    ' Like the other handlers, the grid row is mapped through SelectedCharIndex.
+                    Dim charIndex As Integer = SelectedCharIndex(dgv, dgv.CurrentCell.RowIndex)
                     FillDgvCharProperties(DgvCharacteristicProperties, charIndex)
                 End If
             End If
@@ -570,10 +569,10 @@ Partial Public Class FormFirst
 
                     For i As Integer = 0 To items.Count - 1
                         Dim item = items(i)
-                        ' Each part is looked up by its shown value; with no match, kv is the
+                        ' Each part is looked up by its stored key; with no match, kv is the
                         ' default pair whose Key and Value are Nothing, so the part keeps its own
                         ' text.
-                        Dim kv = dct.FirstOrDefault(Function(kvp) kvp.Value.Equals(item))
+                        Dim kv = dct.FirstOrDefault(Function(kvp) kvp.Key.Equals(item))
 
                         ' The measurement date part is replaced by the text of the date format
                         ' example label.
