@@ -60,6 +60,9 @@ Public Class FormSearch
                         ' cell whose text has not been shown yet. Cells repeating that text are
                         ' skipped, and nothing more is selected until the search text changes.
                         If Not showedItemsList.Contains(CStr(item.FormattedValue)) Then
+                            grid.ClearSelection()
+                            grid.CurrentCell = item
+                            grid.FirstDisplayedScrollingRowIndex = item.RowIndex
                             item.Selected = True
                             showedItemsList.Add(CStr(item.FormattedValue))
                             Exit For
