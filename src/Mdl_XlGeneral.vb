@@ -77,7 +77,9 @@ Module Mdl_XlGeneral
                 Return xFile
             End If
         Catch nullEx As UnauthorizedAccessException
-            MessageBox.Show(New Form With {.TopMost = True}, nullEx.Message, mName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, nullEx.Message, mName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)
         End Try
@@ -140,7 +142,9 @@ Module Mdl_XlGeneral
                     ' function still returns False.
                     If IsBookOpenEx(xlsBook) Then
                         Dim msg As String = LangString("Msg_FileInUse")
-                        MessageBox.Show(New Form With {.TopMost = True}, msg.Replace("{0}", xlsBook), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Using owner As New Form With {.TopMost = True}
+                            MessageBox.Show(owner, msg.Replace("{0}", xlsBook), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        End Using
                     End If
                 End If
             End If

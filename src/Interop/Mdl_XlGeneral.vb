@@ -129,6 +129,7 @@ Module Mdl_XlGeneral
 
                 Case Else
                     For Each ap As Object In {XlRng, XlSheet, XlSheets, XlBook, XlBooks}
+                        ReleaseObject(ap)
                     Next
             End Select
         Catch ex As Exception
@@ -236,8 +237,10 @@ Module Mdl_XlGeneral
                             Dim msgTxt As String = LangString("Msg_FileInUse", False)
                             ' A TopMost form is created as the owner, so the warning appears above
                             ' the Excel window.
-                            MessageBox.Show(New Form With {.TopMost = True}, msgTxt.Replace("{0}", xlsBook),
+                            Using owner As New Form With {.TopMost = True}
+                                MessageBox.Show(owner, msgTxt.Replace("{0}", xlsBook),
                                         FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            End Using
                         End If
                     End If
                 End If
@@ -341,6 +344,7 @@ Module Mdl_XlGeneral
     Public Function CanOpenWb(sFile As String) As Boolean
 
         Try
+            XlBook = Nothing
             Try
                 XlBook = XlApp.Workbooks.Open(sFile)
             Catch ex As Exception
@@ -837,13 +841,13 @@ Module Mdl_XlGeneral
                                                      .Column = ColumnIndex(rpt.Column)})
                                 Next
                             ElseIf colList.Count > rowList.Count Then
-                                ' More columns than rows gives one cell per column, all in the row
-                                ' given by the whole Row text, or 0 when Row is empty. Example:
+                                ' More columns than rows gives one cell per column, all in the first
+                                ' row of the row list, or 0 when that list is empty. Example:
                                 ' Row "4" with Column "B-D" gives (4,B), (4,C), (4,D).
                                 xR.Cells = New BindingList(Of ReportCell)
                                 For i As Integer = 0 To colList.Count - 1
                                     xR.Cells.Add(New ReportCell With {
-                                                     .Row = If(Not String.IsNullOrEmpty(rpt.Row), CInt(rpt.Row), Nothing),
+                                                     .Row = If(rowList.Count > 0, CInt(rowList(0)), Nothing),
                                                      .Column = colList(i).Values(0),
                                                      .ColLetter = colList(i).Keys(0)})
                                 Next
