@@ -86,7 +86,9 @@ Module Mdl_Extensions
                 Dim strNewMessage As String = $"<{caller}>{Environment.NewLine}{Environment.NewLine}{config}"
                 ' The new TopMost form acts as owner, which keeps the box in front of other
                 ' windows.
-                MessageBox.Show(New Form With {.TopMost = True}, strNewMessage, $"{Application.ProductName} {appVersion}", MessageBoxButtons.OK, msgIcon)
+                Using owner As New Form With {.TopMost = True}
+                    MessageBox.Show(owner, strNewMessage, $"{Application.ProductName} {appVersion}", MessageBoxButtons.OK, msgIcon)
+                End Using
             End If
             'write message to file
             If Not IO.Directory.Exists(WorkingPath) Then
@@ -105,9 +107,13 @@ Module Mdl_Extensions
                 tw.WriteLine($"{tday}; Version {appVersion}; <{caller}>; {config}")
             End Using
         Catch ex As UnauthorizedAccessException
-            MessageBox.Show(New Form With {.TopMost = True}, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
         Catch ex As Exception
-            MessageBox.Show(New Form With {.TopMost = True}, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
         End Try
     End Sub
 
@@ -131,7 +137,9 @@ Module Mdl_Extensions
         strConfig = (exception.Message & strStackTrace).Replace(vbNewLine, "; ")
         If onlyPath Then strConfig &= $"{vbNewLine}{vbNewLine}{IO.Path.GetDirectoryName(strFile)}"
 
-        MessageBox.Show(New Form With {.TopMost = True}, strConfig, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Using owner As New Form With {.TopMost = True}
+            MessageBox.Show(owner, strConfig, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Using
     End Sub
 
     <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")>
