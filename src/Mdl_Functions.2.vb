@@ -77,10 +77,14 @@ Module Mdl_Functions
             Dim fnl As String = (ex.Message & Fehlermeldung).Replace(vbNewLine, "; ")
 
             If showDimension IsNot Nothing Then fnl = showDimension & vbNewLine & fnl
-            If ShowMsg = True Then MessageBox.Show(New Form With {.TopMost = True}, fnl, Application.ProductName & " " & vers, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If ShowMsg = True Then
+                Using owner As New Form With {.TopMost = True}
+                    MessageBox.Show(owner, fnl, Application.ProductName & " " & vers, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End Using
+            End If
 
-            Dim fiDebug As New FileInfo(Path.Combine(WorkingPath, "Debug_VelviLin.txt"))
             If Directory.Exists(WorkingPath) = False Then WorkingPath = Application.StartupPath
+            Dim fiDebug As New FileInfo(Path.Combine(WorkingPath, "Debug_VelviLin.txt"))
             ' A new log gets a header line first; every entry is then appended.
             If fiDebug.Exists = False Then
                 Using sw = New StreamWriter(fiDebug.FullName)
@@ -92,9 +96,13 @@ Module Mdl_Functions
             End Using
 
         Catch unexcept As UnauthorizedAccessException
-            MessageBox.Show(New Form With {.TopMost = True}, ex.Message, RoutineName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, ex.Message, RoutineName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
         Catch e As Exception
-            MessageBox.Show(New Form With {.TopMost = True}, ex.Message, RoutineName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, ex.Message, RoutineName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
         End Try
     End Sub
 
@@ -115,7 +123,9 @@ Module Mdl_Functions
         End If
         Dim fnl As String = (ex.Message & Fehlermeldung).Replace(vbNewLine, "; ")
         If onlyPath = True Then fnl += vbNewLine & vbNewLine & Path.GetDirectoryName(strFile)
-        MessageBox.Show(New Form With {.TopMost = True}, fnl, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Using owner As New Form With {.TopMost = True}
+            MessageBox.Show(owner, fnl, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Using
     End Sub
 
     ''' <summary>
@@ -185,11 +195,11 @@ Module Mdl_Functions
             ' therefore comes from the blue byte, and the remainder split by 256 comes from green.
             c = RGB(ColorValue.R, ColorValue.G, ColorValue.B)
 
-            Red = CInt(c / 65536)
+            Red = c \ 65536
             c = c - CInt(Red * 65536.0)
 
 
-            Green = CInt(c / 256)
+            Green = c \ 256
             c = c - CInt(Green * 256)
 
 
@@ -478,8 +488,8 @@ Module Mdl_Functions
                     End If
 
                     With AsciiReport.OutputFile
-                        ' The "_" default is only passed to FileCount for the counter lookup. The
-                        ' name parts themselves are joined with .Separator.
+                        ' The "_" default is only used for the counter and its lookup in FileCount.
+                        ' The name parts themselves are joined with .Separator.
                         If gSep = String.Empty Then gSep = "_"
                         If gExten = String.Empty Then gExten = ".csv"
 
@@ -502,7 +512,7 @@ Module Mdl_Functions
 
                         ' With the counter on, "Part_4711" becomes, say, "Part_4711_0003", one
                         ' above the number FileCount finds.
-                        If .UseCounter = True Then gFileName = String.Join(.Separator, {gFileName, FileCount(gPath, gFileName, gSep, gExten)})
+                        If .UseCounter = True Then gFileName = String.Join(gSep, {gFileName, FileCount(gPath, gFileName, gSep, gExten)})
 
                         ' Cleaning runs on the assembled name, so characters such as "/" from part
                         ' data or ":" from the time part become "_". The extension is added
@@ -583,12 +593,12 @@ Module Mdl_Functions
                     fName = Path.GetFileNameWithoutExtension(foundFile)
                     If fName.Contains(sep) Then
                         If fName.Substring(0, fName.LastIndexOf(sep)) = fileName Then
-                            ' The counter is taken as the last fileExten.Length characters of the
-                            ' name. With ".csv" these are the four digits written by "D4", e.g.
-                            ' "Part_0003" gives 3 and the result "0004". number keeps the value of
-                            ' the last matching file visited.
-                            If IsNumeric(fName.Substring(fName.Length - fileExten.Length)) Then
-                                number = CInt(fName.Substring(fName.Length - fileExten.Length))
+                            ' The counter is taken as the text after the last sep, e.g.
+                            ' "Part_0003" gives 3 and the result "0004". number keeps the highest
+                            ' value of all matching files.
+                            Dim n As Integer
+                            If Integer.TryParse(fName.Substring(fName.LastIndexOf(sep) + sep.Length), n) Then
+                                number = Math.Max(number, n)
                             End If
                         End If
                     End If
@@ -1120,7 +1130,9 @@ Module Mdl_Functions
             ShowErrorMessage(unexcept, sPath, False)
             Return False
         Catch e As Exception
-            MessageBox.Show(New Form With {.TopMost = True}, e.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, e.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
             Return False
         End Try
 
@@ -1138,7 +1150,9 @@ Module Mdl_Functions
                 Return ua.DirectoryPermissionsExist(WorkingPath, sFile, "FileWrite")
             End If
         Catch e As Exception
-            MessageBox.Show(New Form With {.TopMost = True}, e.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, e.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
         End Try
         Return False
     End Function
@@ -1210,16 +1224,20 @@ Module Mdl_Functions
                     ' Use is False. A Nothing Row equals "" in VB comparison and counts as
                     ' missing.
                     If Not ExcelReport.Report(6).Use Or ExcelReport.Report(6).Row = "" Then
-                        MessageBox.Show(New Form With {.TopMost = True},
-                                        LangString("Msg_CharsNeeded"),
-                                        FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Using owner As New Form With {.TopMost = True}
+                            MessageBox.Show(owner,
+                                            LangString("Msg_CharsNeeded"),
+                                            FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        End Using
                         Return False
                     End If
                 Case Else
                     If Not ExcelReport.Report(6).Use Or ExcelReport.Report(6).Column = "" Then
-                        MessageBox.Show(New Form With {.TopMost = True},
-                                        LangString("Msg_CharsNeeded"),
-                                        FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Using owner As New Form With {.TopMost = True}
+                            MessageBox.Show(owner,
+                                            LangString("Msg_CharsNeeded"),
+                                            FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        End Using
                         Return False
                     End If
             End Select
@@ -1312,12 +1330,12 @@ Module Mdl_Functions
 
                                     Select Case True
                                         Case IsError
-                                            tssl.BackColor = Color.Red
+                                            tssl.GetCurrentParent().BackColor = Color.Red
                                             If tssl.GetCurrentParent().Parent.Name.ToUpper = "FORMFIRST" Then
                                                 If PboxOpenFolder IsNot Nothing Then PboxOpenFolder.Visible = False
                                             End If
                                         Case Else
-                                            tssl.BackColor = Color.FromArgb(0, 151, 186)
+                                            tssl.GetCurrentParent().BackColor = Color.FromArgb(0, 151, 186)
                                             Try
                                                 If tssl.GetCurrentParent().Parent.Name.ToUpper = "FORMFIRST" Then
                                                     If PboxOpenFolder IsNot Nothing Then
@@ -1618,7 +1636,9 @@ Module Mdl_Functions
         Catch ex As IOException
             If showMsg = True Then
                 Dim err As String = (ex.Message & " <" & FilePath & ">").Replace(vbNewLine, "; ")
-                ShowErrorMessage(ex, err, False)
+                Using owner As New Form With {.TopMost = True}
+                    MessageBox.Show(owner, err, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End Using
             End If
             Return True
         End Try
