@@ -70,9 +70,9 @@ Module Mdl_Functions
 
          Dim nColor As Long = RGB(ColorValue.R, ColorValue.G, ColorValue.B)
 
-         Dim nRed As Long = CInt(nColor / 65536)
+         Dim nRed As Long = nColor \ 65536
          Dim nAdj As Long = CInt(nRed * 65536.0)
-         Dim nGreen As Long = CInt((nColor - nAdj) / 256)
+         Dim nGreen As Long = (nColor - nAdj) \ 256
          Dim nBlue As Long = nColor - nAdj - CInt(nGreen * 256)
 
          Dim nRed2 As Long = nRed
@@ -258,7 +258,10 @@ Module Mdl_Functions
          Dim w As Integer = img.Width
          Dim h As Integer = img.Height
          Dim bm As New Bitmap(w, h)
-         Dim img2 As Image = Image.FromHbitmap(bm.GetHbitmap)
+         Dim hBmp As IntPtr = bm.GetHbitmap
+         Dim img2 As Image = Image.FromHbitmap(hBmp)
+         DeleteObject(hBmp)
+         bm.Dispose()
          Using g As Graphics = Graphics.FromImage(img2)
             g.DrawImage(img, New Rectangle(0, 0, w, h), 0, 0, w, h, GraphicsUnit.Pixel, Attr)
          End Using
@@ -270,10 +273,12 @@ Module Mdl_Functions
 
    End Function
 
+   Private Declare Function DeleteObject Lib "gdi32.dll" (ByVal hObject As IntPtr) As Boolean
+
    'https://www.c-sharpcorner.com/UploadFile/2d5c4b/convert-forecolor-of-icons-to-a-given-color/
    Public Function InvertImageColors(ByVal img As Image,
                                      ByVal fromColor As Color) As Image
-      ' Each channel becomes colorFlag minus its value, and alpha is kept. With Color.White the
+      ' Each channel becomes colorFlag minus its value, but not below 0, and alpha is kept. With Color.White the
       ' flag is 255, so a channel of 200 becomes 55; with Color.Gray the flag is 100, and any
       ' other fromColor leaves it at 0. The work is done pixel by pixel on a new Bitmap built from
       ' img, so the input image itself is not changed.
@@ -295,9 +300,9 @@ Module Mdl_Functions
             Dim pixelColor As Color = bitmapImage.GetPixel(x, y)
             'Invert color and write to pixel
             pixelColor = Color.FromArgb(pixelColor.A,
-                                        colorFlag - pixelColor.R,
-                                        colorFlag - pixelColor.G,
-                                        colorFlag - pixelColor.B)
+                                        Max(0, colorFlag - pixelColor.R),
+                                        Max(0, colorFlag - pixelColor.G),
+                                        Max(0, colorFlag - pixelColor.B))
             bitmapImage.SetPixel(x, y, pixelColor)
          Next
       Next y
@@ -1107,8 +1112,10 @@ Module Mdl_Functions
             Return FileAccess.DirectoryPermissionsExist(WorkingPath, sFile)
          End If
       Catch ex As Exception
-         MessageBox.Show(New Form With {.TopMost = True}, ex.Message, Application.ProductName,
-                         MessageBoxButtons.OK, MessageBoxIcon.Error)
+         Using owner As New Form With {.TopMost = True}
+            MessageBox.Show(owner, ex.Message, Application.ProductName,
+                            MessageBoxButtons.OK, MessageBoxIcon.Error)
+         End Using
       End Try
 
       Return False
@@ -1183,8 +1190,10 @@ Module Mdl_Functions
                   ' Or evaluates both sides. Comparing Row with an empty string also matches
                   ' Nothing in Visual Basic.
                   If Not .Use Or .Row = "" Then
-                     MessageBox.Show(New Form With {.TopMost = True}, LangString("Msg_CharsNeeded", False), FormTitle(True),
-                     MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                     Using owner As New Form With {.TopMost = True}
+                        MessageBox.Show(owner, LangString("Msg_CharsNeeded", False), FormTitle(True),
+                        MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                     End Using
                      Return False
                   Else
                      Return True
@@ -1193,8 +1202,10 @@ Module Mdl_Functions
                Case Else
 
                   If Not .Use Or .Column = "" Then
-                     MessageBox.Show(New Form With {.TopMost = True}, LangString("Msg_CharsNeeded", False), FormTitle(True),
-                     MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                     Using owner As New Form With {.TopMost = True}
+                        MessageBox.Show(owner, LangString("Msg_CharsNeeded", False), FormTitle(True),
+                        MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                     End Using
                      Return False
                   Else
                      Return True
@@ -1718,12 +1729,14 @@ Module Mdl_Functions
    Public Function ExcelInstalled() As Boolean
       Try
          If Not AppStartParameter.NoExcel Then
-            Dim excelKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
-            If excelKey IsNot Nothing Then
-               Dim excelVers As RegistryKey = excelKey.OpenSubKey("CurVer", False)
+            Using excelKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+               If excelKey IsNot Nothing Then
+                  Using excelVers As RegistryKey = excelKey.OpenSubKey("CurVer", False)
 
-               Return Not excelVers?.GetValue("").ToString Is Nothing
-            End If
+                     Return Not excelVers?.GetValue("").ToString Is Nothing
+                  End Using
+               End If
+            End Using
          End If
       Catch ex As Exception
          WriteErrorMessage(ex, False, NameOf(ExcelInstalled), MessageBoxIcon.Error)
@@ -1764,9 +1777,13 @@ Module Mdl_Functions
          Return logFile
 
       Catch ex As UnauthorizedAccessException
-         MessageBox.Show(New Form With {.TopMost = True}, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+         Using owner As New Form With {.TopMost = True}
+            MessageBox.Show(owner, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+         End Using
       Catch ex As Exception
-         MessageBox.Show(New Form With {.TopMost = True}, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+         Using owner As New Form With {.TopMost = True}
+            MessageBox.Show(owner, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+         End Using
       End Try
 
       Return Nothing
