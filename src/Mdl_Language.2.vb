@@ -348,7 +348,7 @@ Module Mdl_Language
             For i = 0 To dgv.RowCount - 1
                 If CStr(dgv.Item(0, i).Value) <> String.Empty Then
                     Dim cBox As DataGridViewComboBoxColumn = dgv.Columns(0)
-                    Dim valIdx As Integer = cBox.Items.IndexOf(dgv.Rows(i).Cells(0).Value)
+                    Dim valIdx As Integer = If(TypeOf cBox.DataSource Is List(Of String), DirectCast(cBox.DataSource, List(Of String)).IndexOf(CStr(dgv.Rows(i).Cells(0).Value)), cBox.Items.IndexOf(dgv.Rows(i).Cells(0).Value))
                     ' Row i maps to AscValue(i). Rows with an empty value are skipped. A new entry
                     ' is appended only when the list is still shorter than i + 1, and existing
                     ' entries get only their ID rewritten.
