@@ -1,5 +1,6 @@
 Module Mdl_NotifyIcon
     Dim frm As Form
+    Dim menuFont As New Font("Open Sans", 9, FontStyle.Regular)
     Public Sub NotifyHandler(nf As NotifyIcon)
         ' The icon's Tag must hold the form to control. Only one form is kept, so a later call
         ' replaces it.
@@ -37,14 +38,16 @@ Module Mdl_NotifyIcon
                 If AppSettings.General.ThemeLight = False Then
                     MenuEntry.ForeColor = System.Drawing.Color.White
                     MenuEntry.BackColor = System.Drawing.Color.FromArgb(19, 46, 53)
-                    MenuEntry.Font = New Font("Open Sans", 9, FontStyle.Regular)
+                    MenuEntry.Font = menuFont
                     AddHandler MenuEntry.MouseEnter, AddressOf Item_MouseEnter
                     AddHandler MenuEntry.MouseLeave, AddressOf Item_MouseLeave
                 End If
                 AddHandler MenuEntry.Click, AddressOf MenuChoice
             Next
 
+            Dim oldStrip As ContextMenuStrip = nf.ContextMenuStrip
             nf.ContextMenuStrip = cmStrip
+            If oldStrip IsNot Nothing Then oldStrip.Dispose()
         Catch ex As Exception
             WriteErrorMessage(ex, True)
         End Try
