@@ -6,6 +6,11 @@ Module Mdl_NotifyIcon
     ''' </summary>
     Private frm As Form
 
+    ''' <summary>
+    ''' Shared dark-theme menu font, created once and reused by every menu.
+    ''' </summary>
+    Private ReadOnly menuFont As New Font("Open Sans", 9, FontStyle.Regular)
+
     Public Sub NotifyHandler(nf As NotifyIcon)
         ' The icon's Tag must already hold the form, and this must run before any mouse press,
         ' because the handlers read frm without checking it.
@@ -36,7 +41,7 @@ Module Mdl_NotifyIcon
                 If AppSettings.General.ThemeLight = False Then
                     item.ForeColor = Color.White
                     item.BackColor = Color.FromArgb(19, 46, 53)
-                    item.Font = New Font("Open Sans", 9, FontStyle.Regular)
+                    item.Font = menuFont
                     AddHandler item.MouseEnter, AddressOf Item_MouseEnter
                     AddHandler item.MouseLeave, AddressOf Item_MouseLeave
                 End If
@@ -44,7 +49,9 @@ Module Mdl_NotifyIcon
             Next
 
             ' Replaces whatever menu the icon held, so the new items show on this click.
+            Dim oldCms As ContextMenuStrip = myNotifyIcon.ContextMenuStrip
             myNotifyIcon.ContextMenuStrip = cms
+            If oldCms IsNot Nothing Then oldCms.Dispose()
 
         Catch ex As Exception
             WriteErrorMessage(ex, True, "NotifyIcon_MouseDown", MessageBoxIcon.Hand)
