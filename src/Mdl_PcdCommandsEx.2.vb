@@ -189,14 +189,14 @@ Module Mdl_PcdCommandsEx
                     TmpListPcdCmdEx(TmpListPcdCmdEx.Count - 1).LoopEnd = True
 
                 Case PCDLRN.OBTYPE.GOTO_COMMAND
-                    Select Case Pcd.Cmd(PCDLRN.ENUM_FIELD_TYPES.MODE_TYPE, 0)
+                    Select Case cmmd(PCDLRN.ENUM_FIELD_TYPES.MODE_TYPE, 0)
                         Case 1
                             TmpListPcdCmdEx(TmpListPcdCmdEx.Count() - 1).LoopEnd = True
                         Case 2
                             TmpListPcdCmdEx.Add(New ClsDimList With {.InLoop = True, .LoopEnd = False, .LoopType = "DO", .Item = New Dictionary(Of String, Integer)})
                     End Select
                 Case PCDLRN.OBTYPE.IF_GOTO_COMMAND
-                    Select Case Pcd.Cmd(PCDLRN.ENUM_FIELD_TYPES.MODE_TYPE, 0)
+                    Select Case cmmd(PCDLRN.ENUM_FIELD_TYPES.MODE_TYPE, 0)
                         Case 1
                             TmpListPcdCmdEx.Add(New ClsDimList With {.InLoop = True, .LoopEnd = False, .LoopType = "WHILE", .Item = New Dictionary(Of String, Integer)})
                         Case 2
@@ -369,7 +369,7 @@ Module Mdl_PcdCommandsEx
                                 Dim indexStr As String = loopItem.Key
                                 ' A key equal to the ID of the last added characteristic is passed
                                 ' over.
-                                If .ca.Count > 1 Then
+                                If .ca.Count > 0 Then
                                     If indexStr = .ca(.ca.Count() - 1).ID Then
                                         Continue For
                                     End If
@@ -418,7 +418,7 @@ Module Mdl_PcdCommandsEx
                                                                                 .Feat3 = GetFeat(.Feat3)
                                                                             End With
                                                                         End If
-                                                                        PcdDimCmd(x).Skipped = Is_Skipped(PcdDimCmd(x), x, True)
+                                                                        PcdDimCmd(x).Skipped = Is_Skipped(PcdDimCmd(x), n + 1, True)
                                                                         AddPcdDimensions(PcdDimCmd(x), x)
                                                                     End If
                                                                 End If
