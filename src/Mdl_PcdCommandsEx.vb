@@ -107,7 +107,7 @@ Module Mdl_PcdCommandsEx
                     ' For an unmarked dimension, a "(*)" marker and any bracketed index are
                     ' removed, for example "DIM2[1]" becomes "DIM2". Marked dimensions keep their
                     ' ID as delivered.
-                    If (Not dim_n.Marked) AndAlso id.EndsWith("]") Then dim_n.ID = Regex.Replace(id, "\([*]\)|\[[^\\s]*\]", "")
+                    If (Not dim_n.Marked) AndAlso id.EndsWith("]") Then dim_n.ID = Regex.Replace(id, "\([*]\)|\[[^\s\]]*\]", "")
                     ' Re-indexes by item number only when the command has more than one item. For
                     ' example, item 2 of a three-item command turns "DIM2" into "DIM2[2]", while a
                     ' single-item command keeps the bare ID.
@@ -221,11 +221,10 @@ Module Mdl_PcdCommandsEx
                                 'Add subLoopDoLoop loop into looping and cmdSections
                                 Dim subLoopDoLoop As ClsLoop = GetLoop(cmmd(PCDLRN.ENUM_FIELD_TYPES.UID, 0).ToString,
                                                                  LoopType.DoUntil, 1, 0, New List(Of Integer))
-                                ' AndAlso binds tighter than OrElse, so the new loop is top-level
-                                ' only when the list is empty, or when the last loop is
-                                ' non-default and closed. A default-type last loop, even though it
-                                ' was just marked ended, receives the new loop as its sub-loop.
-                                If looping.Count <= 0 OrElse looping.Last.Type <> LoopType.Default AndAlso looping.Last.End Then
+                                ' The new loop is top-level when the list is empty or the last
+                                ' loop is closed, which includes a default-type loop just marked
+                                ' ended. Otherwise it becomes a sub-loop of the open loop.
+                                If looping.Count <= 0 OrElse looping.Last.End Then
                                     looping.Add(subLoopDoLoop)
                                     cmdSections.Add(New ClsDimSection() With {.Items = New Dictionary(Of String, Integer), .InLoop = True, .Loop = subLoopDoLoop})
                                 Else
@@ -250,7 +249,7 @@ Module Mdl_PcdCommandsEx
                                 'Add subLoopWhile into looping and cmdSections
                                 Dim subLoopWhile As ClsLoop = GetLoop(cmmd(PCDLRN.ENUM_FIELD_TYPES.UID, 0).ToString,
                                                                  LoopType.While, 1, 0, New List(Of Integer))
-                                If looping.Count <= 0 OrElse looping.Last.Type <> LoopType.Default AndAlso looping.Last.End Then
+                                If looping.Count <= 0 OrElse looping.Last.End Then
                                     looping.Add(subLoopWhile)
                                     cmdSections.Add(New ClsDimSection() With {.Items = New Dictionary(Of String, Integer),
                                                     .InLoop = True, .Loop = subLoopWhile})
@@ -381,7 +380,7 @@ Module Mdl_PcdCommandsEx
     Private Function GetID(dimID As String, loopIndex As Integer, Optional isInLoop As Boolean = True) As String
         If isInLoop Then
             If loopIndex <= 0 Then loopIndex = 1
-            Dim lpID As String = Regex.Replace(dimID, "\([*]\)|\[[^\\s]*\]", "")
+            Dim lpID As String = Regex.Replace(dimID, "\([*]\)|\[[^\s\]]*\]", "")
             Return $"{lpID}[{loopIndex}]"
         Else
             Return dimID
@@ -603,9 +602,9 @@ Module Mdl_PcdCommandsEx
 
                     'Part 1. Process dimensions no. 1 - 15 before entering a loop.
                     For Each kvp As KeyValuePair(Of String, Integer) In sct.Items
-                        ' The key's position in insertion order. CheckItem uses it as a zero-based
-                        ' item offset into the command at the key's recorded position.
-                        Dim itemNumber As Integer = sct.Items.ToList.IndexOf(kvp)
+                        ' Zero-based item offset into the command at the key's recorded position.
+                        ' Outside a loop the first item is read.
+                        Dim itemNumber As Integer = 0
                         Call CheckItem(charOnline, compareList, kvp, itemNumber)
                     Next
 
@@ -624,7 +623,7 @@ Module Mdl_PcdCommandsEx
                         For lpN As Integer = sct.Loop.StartNo To sct.Loop.EndNo
                             If sct.Loop.SkipNo?.Contains(lpN) Then Continue For
                             For Each kvp As KeyValuePair(Of String, Integer) In sct.Loop.Items
-                                Dim itemNumber As Integer = sct.Loop.Items.ToList.IndexOf(kvp)
+                                Dim itemNumber As Integer = lpN - 1
                                 ' Index suffix for this pass, for example "[3]". CheckItem matches
                                 ' key, key[3] and key[3](*).
                                 Dim fromLoop As String = $"[{lpN}]"
@@ -648,7 +647,7 @@ Module Mdl_PcdCommandsEx
 
                                             sLoop.UsedCounter += 1
                                             For Each kvpSub As KeyValuePair(Of String, Integer) In sLoop.Items
-                                                Dim itemNumber As Integer = sLoop.Items.ToList.IndexOf(kvpSub)
+                                                Dim itemNumber As Integer = sLoop.UsedCounter - 1
                                                 ' Two-part index, sub pass first, for example
                                                 ' "[2,1]" for sub pass 2 in parent pass 1.
                                                 Dim fromLoop As String = $"[{lpSublpN},{lpN}]"
@@ -704,7 +703,7 @@ Module Mdl_PcdCommandsEx
             Dim inLoop As Boolean = False
             ' With no loopID this is just "(*)", which the index-removal search below uses.
             Dim loopNumberLength As String = $"{loopID}(*)"
-            If characteristics.Count > 1 AndAlso kvp.Key.Equals(characteristics.Last.ID) Then Exit Sub '' Workaround remove duplication for NEW_FROM_EDIT/COPY
+            If characteristics.Count > 0 AndAlso kvp.Key.Equals(characteristics.Last.ID) Then Exit Sub '' Workaround remove duplication for NEW_FROM_EDIT/COPY
 
             If logList Is Nothing Then logList = New List(Of String)
 
@@ -763,7 +762,7 @@ Module Mdl_PcdCommandsEx
                         For n = 0 To PcdDimCmd.Count - 1
                             Dim dim_n As ClassDimension = PcdDimCmd(n)
                             If dim_n Is Nothing Then Continue For
-                            Dim id As String = Regex.Replace(dim_n.ID, "\([*]\)|\[[^\\s]*\]", "")
+                            Dim id As String = Regex.Replace(dim_n.ID, "\([*]\)|\[[^\s\]]*\]", "")
                             ' Only dimensions whose ID without index and "(*)" equals the expected
                             ' key are added.
                             If id?.Equals(kvp.Key) Then
@@ -872,7 +871,7 @@ Module Mdl_PcdCommandsEx
                 Dim fHeats() As String = fHeat.Where(Function(x) Not String.IsNullOrEmpty(x)).ToArray()
                 For Each fHeatId As String In fHeats
                     Dim fId As String = fHeatId
-                    fId = Regex.Replace(fId, "\([*]\)|\[[^\\s]*\]", "")
+                    fId = Regex.Replace(fId, "\([*]\)|\[[^\s\]]*\]", "")
                     'Control characteristic (,,) from Diameter, LS command #################
                     Dim suffix() As String = {" - MIN", " - MAX", " - LS"}
                     ' A reference such as "CIR1 - MAX" is reduced to "CIR1" so the feature command
@@ -888,7 +887,7 @@ Module Mdl_PcdCommandsEx
                 Dim datumID() As String = datums.Where(Function(x) Not String.IsNullOrEmpty(x)).ToArray()
                 For Each datId As String In datumID
                     Dim cId As String = datId
-                    cId = Regex.Replace(cId, "\([*]\)|\[[^\\s]*\]", "")
+                    cId = Regex.Replace(cId, "\([*]\)|\[[^\s\]]*\]", "")
                     ' Datums are resolved through DatumList to their command ID. Datums not in the
                     ' list are ignored.
                     If AllDimensions(0).DatumList.Keys.Contains(cId) Then
@@ -959,9 +958,9 @@ Module Mdl_PcdCommandsEx
     Private Function RemoveLoop(ByRef c As Characteristic) As Characteristic
         Try
             If c.ID.EndsWith("]") Then
-                c.ID = Regex.Replace(c.ID, "\([*]\)|\[[^\\s]*\]", "")
-                c.FullID = Regex.Replace(c.FullID, "\([*]\)|\[[^\\s]*\]", "")
-                c.DisplayID = Regex.Replace(c.DisplayID, "\([*]\)|\[[^\\s]*\]", "")
+                c.ID = Regex.Replace(c.ID, "\([*]\)|\[[^\s\]]*\]", "")
+                c.FullID = Regex.Replace(c.FullID, "\([*]\)|\[[^\s\]]*\]", "")
+                c.DisplayID = Regex.Replace(c.DisplayID, "\([*]\)|\[[^\s\]]*\]", "")
                 ' The header block is written only once per run, before the first ID.
                 If notInLoop.Count <= 0 Then
                     notInLoop.Add($"  File name:  {AllDimensions(0).DFileName}")
