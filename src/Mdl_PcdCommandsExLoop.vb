@@ -59,9 +59,9 @@ Module Mdl_PcdCommandsExLoop
     Private Function RemoveLoop(ByRef c As Characteristic) As Characteristic
         Try
             If c.ID.EndsWith("]") Then
-                c.ID = System.Text.RegularExpressions.Regex.Replace(c.ID, "\([*]\)|\[[^\\s]*\]", "")
-                c.FullID = System.Text.RegularExpressions.Regex.Replace(c.FullID, "\([*]\)|\[[^\\s]*\]", "")
-                c.DisplayID = System.Text.RegularExpressions.Regex.Replace(c.DisplayID, "\([*]\)|\[[^\\s]*\]", "")
+                c.ID = System.Text.RegularExpressions.Regex.Replace(c.ID, "\([*]\)|\[[^\s\]]*\]", "")
+                c.FullID = System.Text.RegularExpressions.Regex.Replace(c.FullID, "\([*]\)|\[[^\s\]]*\]", "")
+                c.DisplayID = System.Text.RegularExpressions.Regex.Replace(c.DisplayID, "\([*]\)|\[[^\s\]]*\]", "")
             End If
         Catch ex As Exception
             WriteErrorMessage(ex, True, "RemoveLoop", MessageBoxIcon.Error)
