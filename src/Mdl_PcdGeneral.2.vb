@@ -81,8 +81,9 @@ Module Mdl_PcdGeneral
                     If showMsg Then
                         Dim msg As String = LangString("Msg_DiffUserPrivileges") '"Pc-dmis and VelviLin must have the same user privileges (run as user or run as administrator)!"
                         ' A TopMost owner form keeps the message box above other windows.
-                        Dim mForm As New Form With {.TopMost = True}
-                        MessageBox.Show(mForm, msg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Using mForm As New Form With {.TopMost = True}
+                            MessageBox.Show(mForm, msg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        End Using
                     End If
                     Return False
                 Else
@@ -382,7 +383,7 @@ Module Mdl_PcdGeneral
                 actID = lst.Item(actIdx).ID?.Replace("(*)", "")
 
                 'Schauen, ob ein Balloon im Bezeichner aktiv ist (z.B.  A[representative])
-                actID = System.Text.RegularExpressions.Regex.Replace(actID, "\[[^\\s]*\]", "")
+                actID = System.Text.RegularExpressions.Regex.Replace(actID, "\[[^\s]*\]", "")
 
                 If lst.Count = 1 Then
                     Dim_ItemCounter = 1
@@ -390,7 +391,7 @@ Module Mdl_PcdGeneral
                 ElseIf lst.Count > 1 Then
                     preID = lst.Item(actIdx - 1).ID?.Replace("(*)", "")
                     'Schauen, ob ein Balloon im Bezeichner aktiv ist (z.B.  A[representative])
-                    preID = System.Text.RegularExpressions.Regex.Replace(preID, "\[[^\\s]*\]", "")
+                    preID = System.Text.RegularExpressions.Regex.Replace(preID, "\[[^\s]*\]", "")
 
 
                     'Wenn die aktID der preID entspricht
