@@ -63,7 +63,8 @@ Module Mdl_PcdGeneral
 
             Return Pcd.App IsNot Nothing 'nicht null  - wahr  nicht 0 - wahr
         Catch ex As System.Exception
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
+            WriteErrorMessage(ex, True, NameOf(PcdIsRunning), MessageBoxIcon.Hand)
         End Try
         Return False
     End Function
@@ -97,6 +98,7 @@ Module Mdl_PcdGeneral
             ' returns False instead of throwing.
             Pcd.Part = Pcd.App?.ActivePartProgram
         Catch ex As System.Exception
+            Pcd.Part = Nothing
             WriteErrorMessage(ex, True, NameOf(RoutineIsOpen), MessageBoxIcon.Hand)
         End Try
         Return Pcd.Part IsNot Nothing
@@ -307,7 +309,7 @@ Module Mdl_PcdGeneral
 
             ' In cmdEx mode an entry with the same FullID and Symbol is not added a second time.
             If cmdEx AndAlso dimList.Any(Function(x) x.FullID.Equals(dimFullId) AndAlso x.Symbol.Equals(strSymbol)) Then
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
                 Return
             End If
 
@@ -387,8 +389,8 @@ Module Mdl_PcdGeneral
             If dimList.Count = 1 Then
                 Dim_ItemCounter = 1
             ElseIf dimList.Count > 1 Then
-                Dim currentId = Regex.Replace(dimList(lCount).ID, "\([*]\)|\[[^\\s]*\]", "")
-                Dim prevId = Regex.Replace(dimList(lCount - 1).ID, "\([*]\)|\[[^\\s]*\]", "")
+                Dim currentId = Regex.Replace(dimList(lCount).ID, "\([*]\)|\[[^\s\]]*\]", "")
+                Dim prevId = Regex.Replace(dimList(lCount - 1).ID, "\([*]\)|\[[^\s\]]*\]", "")
                 Dim resoult = currentId.Equals(prevId)
                 ' testlauf is always True here, so the counter grows only when the current ID
                 ' equals the previous one.
@@ -424,7 +426,7 @@ Module Mdl_PcdGeneral
     Private Function ContentWithoutBrackets(originalString As String) As String
         Try
             If originalString IsNot Nothing Then
-                Return Regex.Replace(originalString, "\([*]\)|\[[^\\s]*\]", "")
+                Return Regex.Replace(originalString, "\([*]\)|\[[^\s\]]*\]", "")
             End If
         Catch ex As Exception
             WriteErrorMessage(ex, True, NameOf(ContentWithoutBrackets), MessageBoxIcon.Hand)
@@ -452,7 +454,7 @@ Module Mdl_PcdGeneral
                 For Each item In list.Where(Function(x) Not String.IsNullOrEmpty(x)).ToArray
                     ' Feature-Namensteil von Symbolen trennen
                     'get full Feature-Name with Symbol
-                    item = Regex.Replace(item, "\([*]\)|\[[^\\s]*\]", "")
+                    item = Regex.Replace(item, "\([*]\)|\[[^\s\]]*\]", "")
                     ' Suffixes such as " - MIN" are removed to get the plain feature name, e.g.
                     ' "PLN1 - MAX" becomes "PLN1"; only the first matching suffix is removed.
                     For Each n In {" - MIN", " - MAX", " - LS"}
@@ -474,7 +476,7 @@ Module Mdl_PcdGeneral
                 Dim list2 As New List(Of String) From {pcdDim.Datum1, pcdDim.Datum2, pcdDim.Datum3}
                 For Each datum In list2.Where(Function(x) Not String.IsNullOrEmpty(x)).ToArray
                     'get name to Datum-Name
-                    datum = Regex.Replace(datum, "\([*]\)|\[[^\\s]*\]", "")
+                    datum = Regex.Replace(datum, "\([*]\)|\[[^\s\]]*\]", "")
                     ' Datum names are resolved through DatumList, filled by AddInvalidFeat, to the
                     ' referenced command name; unknown datums are not checked.
                     If AllDimensions(0).DatumList.Keys.Contains(datum) Then
