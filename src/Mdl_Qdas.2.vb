@@ -54,6 +54,7 @@ Module Mdl_Qdas
             If String.IsNullOrEmpty(QdasFile) Then Return False
             Dim sID As String = "" 'ID part number in text file
             Dim sCount As Integer = 0
+            Dim skipSerie As Boolean = False
             ' The "0" is replaced by a three-digit series number in CreateFileName.
             Dim str As String = "_(0)" 'File name extension in case of multi-measurement file
             Dim fileName As String = Path.Combine(Path.GetDirectoryName(QdasFile), Path.GetFileNameWithoutExtension(QdasFile))
@@ -165,12 +166,12 @@ Module Mdl_Qdas
                             ' description trace.
                             Dim New_ As Integer = CInt(sMPLCount.Substring(1, 4))
 
-                            'Verify the Qdas files
-                            If New_ < 100 Then
-                                AddDfxTrace(sMPLCount, sReplace)
-                            Else
-                                AddDfdTrace(sMPLCount, sReplace)
+                            'Skip every line of an unselected measurement serie
+                            If FileDeterms.Count > 1 AndAlso MeasList.Count > 0 Then
+                                Dim iSerie As Integer = FileDeterms.FindIndex(Function(c) c.row = i)
+                                If iSerie > -1 Then skipSerie = Not MeasList.Contains(iSerie + 1)
                             End If
+                            If skipSerie Then Continue For
 
                             'Read measurement series
                             If SLines(i).Substring(5, 1) = "/" Then
@@ -198,13 +199,20 @@ Module Mdl_Qdas
                                 End If
                             End If
 
+                            'Verify the Qdas files, after a new serie has taken over the values trace
+                            If New_ < 100 Then
+                                AddDfxTrace(sMPLCount, sReplace)
+                            Else
+                                AddDfdTrace(sMPLCount, sReplace)
+                            End If
+
                             If DimIndex > 0 Then
                                 If Not DimIndex > DimCount Then
 
                                     With myDimensions(ListIndex).ca(DimIndex - 1)
                                         Select Case sID
                                             Case "K0001"
-                                                .MEAS = CDbl(sReplace)
+                                                .MEAS = Double.Parse(sReplace, System.Globalization.CultureInfo.InvariantCulture)
                                             Case "K0002"
                                                 .KField.K0002 = CInt(sReplace)
                                                 ' Marked and Skipped are always opposite: a K0002 of
@@ -249,11 +257,11 @@ Module Mdl_Qdas
                                             Case "K2009"
                                                 .DimType = QdasK2009(SLines(i))
                                             Case "K2101"
-                                                .NOM = CDbl(sReplace)
+                                                .NOM = Double.Parse(sReplace, System.Globalization.CultureInfo.InvariantCulture)
                                             Case "K2112"
-                                                .LTOL = CDbl(sReplace)
+                                                .LTOL = Double.Parse(sReplace, System.Globalization.CultureInfo.InvariantCulture)
                                             Case "K2113"
-                                                .UTOL = CDbl(sReplace)
+                                                .UTOL = Double.Parse(sReplace, System.Globalization.CultureInfo.InvariantCulture)
                                             Case "K2142"
                                                 .Unit = sReplace
                                             Case "K2900"
@@ -299,6 +307,8 @@ Module Mdl_Qdas
 
             ' The last series is closed here. Each series is stored in FileTraces with the shared
             ' description traces in front of its own value traces.
+            ' The description pass leaves the series to the values pass that follows it.
+            If oriExten = ".dfd" AndAlso Not IsDfx Then Return myDimensions IsNot Nothing
             dfxList.Add(dfxTrace)
             For i = 0 To dfxList.Count - 1
                 qdasTrace.AddRange(dfdTrace)
@@ -473,7 +483,7 @@ Module Mdl_Qdas
                                 AddDfxTrace("K0001/" & j + 1, sValues(0))
                             End If
                         End If
-                        If Nbr > 1 Then
+                        If Nbr > 1 + offSet Then
                             If listVal(1 + offSet) <> "" Then
                                 .KField.K0002 = CInt(sValues(1 + offSet))
                                 .Marked = .KField.K0002 <= 0
@@ -481,7 +491,7 @@ Module Mdl_Qdas
                                 AddDfxTrace("K0002/" & j + 1, sValues(1 + offSet))
                             End If
                         End If
-                        If Nbr > 2 Then
+                        If Nbr > 2 + offSet Then
                             If listVal(2 + offSet) <> "" Then
                                 Dim sFormat As String = sValues(2 + offSet)
                                 .StrDate = sFormat.Substring(0, sFormat.LastIndexOf("/"))
@@ -489,37 +499,37 @@ Module Mdl_Qdas
                                 AddDfxTrace("K0004/" & j + 1, sValues(2 + offSet))
                             End If
                         End If
-                        If Nbr > 3 Then
+                        If Nbr > 3 + offSet Then
                             If listVal(3 + offSet) <> "" Then
                                 AddDfxTrace("K0005/" & j + 1, sValues(3 + offSet))
                             End If
                         End If
-                        If Nbr > 4 Then
+                        If Nbr > 4 + offSet Then
                             If listVal(4 + offSet) <> "" Then
                                 AddDfxTrace("K0006/" & j + 1, sValues(4 + offSet))
                             End If
                         End If
-                        If Nbr > 5 Then
+                        If Nbr > 5 + offSet Then
                             If listVal(5 + offSet) <> "" Then
                                 AddDfxTrace("K0007/" & j + 1, sValues(5 + offSet))
                             End If
                         End If
-                        If Nbr > 6 Then
+                        If Nbr > 6 + offSet Then
                             If listVal(6 + offSet) <> "" Then
                                 AddDfxTrace("K0008/" & j + 1, sValues(6 + offSet))
                             End If
                         End If
-                        If Nbr > 7 Then
+                        If Nbr > 7 + offSet Then
                             If listVal(7 + offSet) <> "" Then
                                 AddDfxTrace("K0010/" & j + 1, sValues(7 + offSet))
                             End If
                         End If
-                        If Nbr > 8 Then
+                        If Nbr > 8 + offSet Then
                             If listVal(8 + offSet) <> "" Then
                                 AddDfxTrace("K0011/" & j + 1, sValues(8 + offSet))
                             End If
                         End If
-                        If Nbr > 9 Then
+                        If Nbr > 9 + offSet Then
                             If listVal(9 + offSet) <> "" Then
                                 AddDfxTrace("K0012/" & j + 1, sValues(9 + offSet))
                             End If
