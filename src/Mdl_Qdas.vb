@@ -117,6 +117,7 @@ Module Mdl_Qdas
         Try
             If String.IsNullOrEmpty(QdasFile) Then Return False
             Dim sID As String = ""
+            Dim skipSerie As Boolean = False
             ' Name template. CreateFileName replaces its "0" with the three-digit series number,
             ' e.g. index 2 gives "_(003)".
             Dim sExtension As String = "_(0)"
@@ -129,7 +130,7 @@ Module Mdl_Qdas
             '   >>> READ FILE STREAM LINES
             SLines = (From st As String In IO.File.ReadAllLines(QdasFile, Encoding.Default)
                       Where Not String.IsNullOrEmpty(st) AndAlso Not st.ToUpper.StartsWith("K5")).ToList
-            ' Turns values such as "2,34" into "2.34" before CDbl and Val read them. Val accepts
+            ' Turns values such as "2,34" into "2.34" before Double.Parse and Val read them. Val accepts
             ' only a dot as the decimal separator. Commas inside text values are changed as well.
             SLines = (From s As String In SLines Select s.Replace(",", ".")).ToList
             '   Without .dfx file then add new measurement file
@@ -213,15 +214,6 @@ Module Mdl_Qdas
                                 ' False.
                                 Dim sK As String = SLines(i).Substring(0, SLines(i).IndexOf(" "))
                                 Dim sV As String = SLines(i).Substring(SLines(i).IndexOf(" ") + 1)
-                                '   Add Measurement file Key/Value
-                                If CInt(sK.Substring(1, 4)) < 100 Then
-                                    ' The key number is read from characters 1 to 4, e.g. K0001
-                                    ' gives 1, which goes to dfxTrace, and K2001 gives 2001, which
-                                    ' goes to dfdTrace. Non-numeric digits throw.
-                                    AddDfxTrace(sK, sV)
-                                Else
-                                    AddDfdTrace(sK, sV)
-                                End If
 
                                 '   Check if has several measurements inside 1 file(dfx)
                                 If SLines(i).Substring(5, 1) = "/" AndAlso Not SLines(i).StartsWith("K5") Then
@@ -233,16 +225,28 @@ Module Mdl_Qdas
                                         Dim ind1 As Integer = rowSep.FindIndex(Function(c) c.row = i)
                                         If ind1 > -1 Then
                                             If MeasList.Count > 0 Then
-                                                ' Continue For skips the rest of this line,
-                                                ' including its value and the progress update, when
-                                                ' its series number is not selected.
-                                                If Not MeasList.Contains(ind1 + 1) Then Continue For
+                                                ' Continue For skips the rest of this line and,
+                                                ' through skipSerie, the following lines of the
+                                                ' series, including their values and the progress
+                                                ' update, when its series number is not selected.
+                                                skipSerie = Not MeasList.Contains(ind1 + 1)
+                                                If skipSerie Then Continue For
                                             End If
                                             ' Either renames the current list or opens a new one
                                             ' for this series.
                                             CreateFileName(sFileName, sExtension, oriExten, ind1)
                                         End If
                                     End If
+                                End If
+                                If skipSerie Then Continue For
+                                '   Add Measurement file Key/Value
+                                If CInt(sK.Substring(1, 4)) < 100 Then
+                                    ' The key number is read from characters 1 to 4, e.g. K0001
+                                    ' gives 1, which goes to dfxTrace, and K2001 gives 2001, which
+                                    ' goes to dfdTrace. Non-numeric digits throw.
+                                    AddDfxTrace(sK, sV)
+                                Else
+                                    AddDfdTrace(sK, sV)
                                 End If
                                 '' >>> "K0001/": Dimension Value
                                 '' >>> "0": Corresponding to multi Measurement number
@@ -256,7 +260,7 @@ Module Mdl_Qdas
                                         Case "K0001" ' >>> Meas Value
                                             ' Relies on the dot produced by the earlier comma
                                             ' replacement.
-                                            myDimension.MEAS = CDbl(sV)
+                                            myDimension.MEAS = Double.Parse(sV, System.Globalization.CultureInfo.InvariantCulture)
                                         Case "K0002" ' >>> Selection | Nominale | Marked..
                                             myDimension.KField.K0002 = CInt(sV)
                                             ' A value of 0 or less sets Marked and a value above 0
@@ -305,11 +309,11 @@ Module Mdl_Qdas
                                             myDimension.KField.K2009 = SLines(i).Substring(SLines(i).LastIndexOf(Chr(32)) + 1).Trim
                                             myDimension.DimType = QdasK2009(myDimension.KField.K2009)
                                         Case "K2101" ' >>> Dimension Nominale value
-                                            myDimension.NOM = CDbl(sV)
+                                            myDimension.NOM = Double.Parse(sV, System.Globalization.CultureInfo.InvariantCulture)
                                         Case "K2112" ' >>>  Tolerance Lower Value
-                                            myDimension.LTOL = CDbl(sV)
+                                            myDimension.LTOL = Double.Parse(sV, System.Globalization.CultureInfo.InvariantCulture)
                                         Case "K2113" ' >>> Tolerance Upper Value
-                                            myDimension.UTOL = CDbl(sV)
+                                            myDimension.UTOL = Double.Parse(sV, System.Globalization.CultureInfo.InvariantCulture)
                                         Case "K2142" ' >>> Unit of Measurement
                                             myDimension.Unit = sV
                                         Case "K2900" '  >>> Dimension metaDatas and other information
@@ -340,6 +344,7 @@ Module Mdl_Qdas
                                         CreateFileName(sFileName, sExtension, oriExten, ind2)
                                     End If
                                 End If
+                                If skipSerie Then Continue For
                                 ' ReadMeasSerie starts from DimIndex 0, which was set just above.
                                 ReadMeasSerie(SLines(i).Split(Chr(15)).ToList)
                         End Select
@@ -519,7 +524,7 @@ ErrorExit:
                         dimension.MEAS = Val(meas(0))
                         AddDfxTrace("K0001/" & i + 1, meas(0))
                     End If
-                    If measCount > 1 AndAlso listMeas(pos + 1) <> "" Then
+                    If measCount > pos + 1 AndAlso listMeas(pos + 1) <> "" Then
                         dimension.KField.K0002 = CInt(meas(pos + 1))
                         ' Same rule as on the key lines: a value of 0 or less sets Marked, and a
                         ' value above 0 sets Skipped.
@@ -527,7 +532,7 @@ ErrorExit:
                         dimension.Skipped = dimension.KField.K0002 > 0
                         AddDfxTrace("K0002/" & i + 1, meas(1 + pos))
                     End If
-                    If measCount > 2 AndAlso listMeas(pos + 2) <> "" Then
+                    If measCount > pos + 2 AndAlso listMeas(pos + 2) <> "" Then
                         With meas(pos + 2)
                             ' The date/time split matches the K0004 key-line path: text before the
                             ' last "/" is the date and text after it is the time.
@@ -537,33 +542,33 @@ ErrorExit:
                         End With
                     End If
                     '   K0005
-                    If measCount > 3 AndAlso listMeas(pos + 3) <> "" Then
+                    If measCount > pos + 3 AndAlso listMeas(pos + 3) <> "" Then
                         ' Subfields pos + 3 to pos + 9 are recorded only as traces. They do not
                         ' change the Characteristic.
                         AddDfxTrace("K0005/" & i + 1, meas(3 + pos))
                     End If
                     '   K0006
-                    If measCount > 4 AndAlso listMeas(pos + 4) <> "" Then
+                    If measCount > pos + 4 AndAlso listMeas(pos + 4) <> "" Then
                         AddDfxTrace("K0006/" & i + 1, meas(4 + pos))
                     End If
                     '   K0007
-                    If measCount > 5 AndAlso listMeas(pos + 5) <> "" Then
+                    If measCount > pos + 5 AndAlso listMeas(pos + 5) <> "" Then
                         AddDfxTrace("K0007/" & i + 1, meas(5 + pos))
                     End If
                     '   K0008
-                    If measCount > 6 AndAlso listMeas(pos + 6) <> "" Then
+                    If measCount > pos + 6 AndAlso listMeas(pos + 6) <> "" Then
                         AddDfxTrace("K0008/" & i + 1, meas(6 + pos))
                     End If
                     '   K0010
-                    If measCount > 7 AndAlso listMeas(pos + 7) <> "" Then
+                    If measCount > pos + 7 AndAlso listMeas(pos + 7) <> "" Then
                         AddDfxTrace("K0010/" & i + 1, meas(7 + pos))
                     End If
                     '   K0011
-                    If measCount > 8 AndAlso listMeas(pos + 8) <> "" Then
+                    If measCount > pos + 8 AndAlso listMeas(pos + 8) <> "" Then
                         AddDfxTrace("K0011/" & i + 1, meas(8 + pos))
                     End If
                     '   K0012
-                    If measCount > 9 AndAlso listMeas(pos + 9) <> "" Then
+                    If measCount > pos + 9 AndAlso listMeas(pos + 9) <> "" Then
                         AddDfxTrace("K0012/" & i + 1, meas(9 + pos))
                     End If
                     '   Search next Dimension
