@@ -21,11 +21,10 @@ Module Mdl_Quindos
             If System.IO.Path.GetExtension(Quindos_File).ToUpper = ".TXT" Then
                 ResultColorIndex = 1
                 If String.IsNullOrEmpty(Quindos_File) Then Exit Function
-                ' Blank lines are dropped. Distinct also removes exact duplicate lines, so two
-                ' identical feature lines yield one feature.
+                ' Blank lines are dropped. Identical feature lines are kept as separate features.
                 SLines = System.IO.File.ReadAllLines(Quindos_File, System.Text.Encoding.Default).Where(Function(t)
                                                                                                            Return Not String.IsNullOrWhiteSpace(t)
-                                                                                                       End Function).Distinct.ToList
+                                                                                                       End Function).ToList
                 ListIndex += 1
                 AllDimensions.Add(New CharacteristicsList)
                 AllDimensions(ListIndex) = New CharacteristicsList With {
