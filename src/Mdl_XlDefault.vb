@@ -200,10 +200,10 @@ Module Mdl_XlDefault
             Dim rngNOM As Range = XlSheet.Range("B2:B" & lastRow)
             Dim rngUTOL As Range = XlSheet.Range("C2:C" & lastRow)
             Dim rngLTOL As Range = XlSheet.Range("D2:D" & lastRow)
-            Dim xl_id As List(Of String) = CType(rngID.Value2, Object(,)).Cast(Of Object).[Select](Function(s) CType(s, String)).ToList()
-            Dim xl_nom As List(Of String) = CType(rngNOM.Value2, Object(,)).Cast(Of Object).[Select](Function(s) CType(s, String)).ToList()
-            Dim xl_uTol As List(Of String) = CType(rngUTOL.Value2, Object(,)).Cast(Of Object).[Select](Function(s) CType(s, String)).ToList()
-            Dim xl_lTol As List(Of String) = CType(rngLTOL.Value2, Object(,)).Cast(Of Object).[Select](Function(s) CType(s, String)).ToList()
+            Dim xl_id As List(Of String) = RangeValues(rngID)
+            Dim xl_nom As List(Of String) = RangeValues(rngNOM)
+            Dim xl_uTol As List(Of String) = RangeValues(rngUTOL)
+            Dim xl_lTol As List(Of String) = RangeValues(rngLTOL)
             Dim idRng As New IdSheetRng
             For idx As Integer = 0 To xl_id.Count - 1
                 idRng.Xrng.Add(New ClsCharacteristics() With {.FullID = xl_id(idx), .NOM = CDbl(xl_nom(idx)), .UTOL = CDbl(xl_uTol(idx)), .LTOL = CDbl(xl_lTol(idx))})
@@ -213,11 +213,12 @@ Module Mdl_XlDefault
             ' above only catches growth.
             Dim query = (From x As ClsCharacteristics In lstIdRng.ToList Where Not idRng.Xrng.Any(Function(t) x.FullID.Equals(t.FullID)) Select x).ToList
             If query.Count > 0 Then Return True
-            ' Stored rows and current characteristics are paired by position, not by ID. lstId
-            ' keeps the sheet's row order, so values are only compared correctly when the ID sheet
-            ' and the current list are in the same order.
+            ' Stored rows and current characteristics are paired by position, as the report sheets
+            ' hold them. lstId keeps the sheet's row order, so a characteristic that stands at
+            ' another position than on the ID sheet counts as a change before values are compared.
             Dim lstId As List(Of ClsCharacteristics) = (From x As ClsCharacteristics In idRng.Xrng Where lstIdRng.Any(Function(t) x.FullID.Equals(t.FullID)) Select x).ToList
             For idx As Integer = 0 To lstId.Count - 1
+                If Not lstIdRng(idx).FullID.Equals(lstId(idx).FullID) Then Return True
                 ' Current values are rounded to 8 places, as WriteIDSheet did when storing them,
                 ' so 12.000000004 matches a stored 12.
                 If Math.Round(lstIdRng(idx).NOM, 8) <> lstId(idx).NOM Then Return True
@@ -231,6 +232,14 @@ Module Mdl_XlDefault
             Return True
         End Try
         Return False
+    End Function
+    ''' <summary>
+    ''' Reads a range's values as strings; a single cell gives a list with one item.
+    ''' </summary>
+    Private Function RangeValues(rng As Range) As List(Of String)
+        Dim v As Object = rng.Value2
+        If TypeOf v Is Object(,) Then Return CType(v, Object(,)).Cast(Of Object).[Select](Function(s) CType(s, String)).ToList()
+        Return New List(Of String) From {CType(v, String)}
     End Function
     ''' <summary>
     ''' Characteristics run down the rows listed in Report(6).Row, and this run's results go into
@@ -505,9 +514,9 @@ Module Mdl_XlDefault
                 ' the first result row.
                 If ctrCol > lastCol Then
                     CreateReportSheet(XlBook, ReportNum + 1, PageNum)
+                    colIdx = 0 : ctrCol = CInt(lstRowName(0))
                     'Write header row
                     If Not HeaderColumnReport(ctrCol) Then Return False
-                    colIdx = 0 : ctrCol = CInt(lstRowName(0))
                 End If
 
                 ' When every characteristic column of the page is used, the next characteristic
