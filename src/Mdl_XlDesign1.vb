@@ -109,7 +109,7 @@ Module Mdl_XlDesign1
 					If Not XlBooks.Count > 0 Then XlApp.Quit()
 
 				Else
-					XlBook.Close(True)
+					XlBook.Close(False)
 				End If
 
 			End If
@@ -209,7 +209,8 @@ Module Mdl_XlDesign1
 					If trgtColumn > 0 Then
 
 						XlRng = XlSheet.Range(XlSheet.Cells(sRow, trgtColumn), XlSheet.Cells(eRow, trgtColumn))
-						Dim csh As Object(,) = XlRng.Value2
+						Dim cshValue As Object = XlRng.Value2
+						Dim csh As Object(,) = If(TypeOf cshValue Is Object(,), CType(cshValue, Object(,)), New Object(,) {{cshValue}})
 						Dim cashID As List(Of String) = csh.Cast(Of Object)().[Select](Function(s) CStr(s)).ToList()
 
 						' CStr keeps empty cells as Nothing. So an ID header with no values at all
@@ -236,7 +237,7 @@ Module Mdl_XlDesign1
 						' rows until we find the first empty cell.
 
 						XlRng = XlSheet.Range(XlSheet.Cells(sRow, trgtColumn),
-								XlSheet.Cells(sRow, XlSheet.UsedRange.Columns.Count))
+								XlSheet.Cells(sRow, XlSheet.UsedRange.Column + XlSheet.UsedRange.Columns.Count))
 
 						For Each xRng As Excel.Range In XlRng
 
@@ -515,7 +516,8 @@ Module Mdl_XlDesign1
 				If sColumn > 0 Then
 
 					XlRng = XlSheet.Range(XlSheet.Cells(trgtColumn, sColumn), XlSheet.Cells(trgtColumn, eColumn))
-					Dim csh As Object(,) = XlRng.Value2
+					Dim cshValue As Object = XlRng.Value2
+					Dim csh As Object(,) = If(TypeOf cshValue Is Object(,), CType(cshValue, Object(,)), New Object(,) {{cshValue}})
 					Dim cashID As List(Of String) = csh.Cast(Of Object)().[Select](Function(s) CStr(s)).ToList()
 
 					If cashID.Any(Function(v) v IsNot Nothing) Then
@@ -539,13 +541,13 @@ Module Mdl_XlDesign1
 					Case 0
 
 						XlRng = XlSheet.Range(XlSheet.Cells(trgtRow, sColumn),
-							XlSheet.Cells(XlSheet.UsedRange.Row, eColumn))
+							XlSheet.Cells(Math.Max(trgtRow, XlSheet.UsedRange.Row + XlSheet.UsedRange.Rows.Count), eColumn))
 
 						For Each xRng As Excel.Range In XlRng
 
 							If xRng.Value Is Nothing Then
 
-								eRow = xRng.Column
+								eRow = xRng.Row
 
 								Exit For
 
@@ -882,14 +884,17 @@ Module Mdl_XlDesign1
 			Dim filtered = (From x In MyChar.ToList()
 							Where Not lstXlID.Any(Function(t) x.DisplayID.Equals(t))).ToList()
 
-			If filtered.Count > 0 Or newCashID.Count > lstXlID.Count Then
+			If filtered.Count > 0 Or newCashID.Count > lstXlID.Count OrElse
+				Not MyChar.Select(Function(x) x.DisplayID).SequenceEqual(lstXlID) Then
 
 				Dim wrnString As String = LangString("Msg_WrongSequence")
 
 				' A new TopMost form is the owner so the warning shows in front of other windows
 				' while Excel is open.
-				MessageBox.Show(New Form With {.TopMost = True}, wrnString, FormTitle(False, False),
-								MessageBoxButtons.OK, MessageBoxIcon.Warning)
+				Using ownerForm As New Form With {.TopMost = True}
+					MessageBox.Show(ownerForm, wrnString, FormTitle(False, False),
+									MessageBoxButtons.OK, MessageBoxIcon.Warning)
+				End Using
 
 				Return False
 
