@@ -24,12 +24,12 @@ Module Mdl_XlGeneral
     ''' </summary>
     Public Function ExcelInstalled() As Boolean
         Try
-            Dim regKeyApp As RegistryKey
-            regKeyApp = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
-            Dim regKeyAppVer As RegistryKey
-            regKeyAppVer = regKeyApp.OpenSubKey("CurVer", False)
-            Dim curVer = regKeyAppVer.GetValue("").ToString
-            Return curVer IsNot Nothing
+            Using regKeyApp As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                Using regKeyAppVer As RegistryKey = regKeyApp.OpenSubKey("CurVer", False)
+                    Dim curVer = regKeyAppVer.GetValue("").ToString
+                    Return curVer IsNot Nothing
+                End Using
+            End Using
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)
         End Try
@@ -99,7 +99,7 @@ Module Mdl_XlGeneral
                 ' The first sheet is renamed to MasterSheet before the first save.
                 XlSheet.Name = MasterSheet
                 Dim xExt As String = IO.Path.GetExtension(xFile)
-                Select Case xExt
+                Select Case xExt.ToLower
                     Case ".xls"
                         XlBook.SaveAs(xFile, XlFileFormat.xlExcel8)
                     Case ".xlsx"
@@ -498,6 +498,7 @@ Module Mdl_XlGeneral
     ''' </summary>
     Public Function CanOpenWb(sFile As String) As Boolean
         Try
+            XlBook = Nothing
             Try
                 XlBook = XlApp.Workbooks.Open(sFile)
             Catch ex As Exception
