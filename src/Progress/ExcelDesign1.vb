@@ -129,9 +129,9 @@ Public Class ExcelDesign1
 
     ''' <summary>
     ''' Reads the cells of a row span at column index, or of a column span at row index, and checks
-    ''' them against the expected IDs; each expected ID only has to occur somewhere in what was
+    ''' them against the expected IDs; each expected ID has to stand at the same position in what was
     ''' read, and the read list must be at least as long as the expected one. Example: expected A,B
-    ''' and sheet B,A gives True; sheet A,C gives False because B is missing.
+    ''' and sheet B,A gives False; sheet A,C gives False because B is missing.
     ''' </summary>
     Private Function SequenceEqual(ByVal charProp As List(Of String), ByVal rows As ExcelRows, ByVal columns As ExcelColumns, ByVal index As Integer) As Boolean
         Try
@@ -151,16 +151,18 @@ Public Class ExcelDesign1
                 case else: return False
             End Select
             '--------------------------------------------------------------------------------------------------*
-            Dim checklist As List(Of String) = (From item As String In charProp
-                                                Where Not stringList.Any(Function(text) item.Equals(text))
-                                                Select item).ToList()
+            Dim checklist As List(Of String) = (From i As Integer In Enumerable.Range(0, charProp.Count)
+                                                Where i >= stringList.Count OrElse Not charProp(i).Equals(stringList(i))
+                                                Select charProp(i)).ToList()
             ' A missing ID or a too short read list shows a warning and makes the caller stop
             ' before writing this measurement.
             If checklist.Count > 0 Or charProp.Count > stringList.Count Then
                 Dim s As String = LangString("Msg_WrongSequence", False)
                 ' The message box is owned by a new topmost form so it appears above other
                 ' windows.
-                MessageBox.Show(New Form With {.TopMost = True}, s, Mdl_Language.FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Using owner As New Form With {.TopMost = True}
+                    MessageBox.Show(owner, s, Mdl_Language.FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                End Using
                 Return False
             End If
             Return True
