@@ -84,9 +84,11 @@ Public Class ExcelPro
                 ' no partial import happens.
                 If FileInUse(sFile, False) Then
                     Dim msg = LangString("Msg_FileInUse", False)
-                    MessageBox.Show(New Form With {.TopMost = True}, msg.Replace("{0}", sFile),
-                                    FormTitle(True),
-                                    MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Using owner As New Form With {.TopMost = True}
+                        MessageBox.Show(owner, msg.Replace("{0}", sFile),
+                                        FormTitle(True),
+                                        MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    End Using
                     Return Nothing
                 End If
             Else
@@ -561,7 +563,7 @@ Public Class ExcelPro
                                 repr.Cells = New BindingList(Of XlGlobal.ReportCell)
 
                                 For j As Integer = 0 To cols.Count - 1
-                                    repr.Cells.Add(New XlGlobal.ReportCell With {.Row = If(Not String.IsNullOrEmpty(r.Row), CInt(r.Row), -1),
+                                    repr.Cells.Add(New XlGlobal.ReportCell With {.Row = If(rows.Count > 0, CInt(rows(0)), -1),
                                                    .Column = cols(j).Values(0),
                                                    .ColLetter = cols(j).Keys(0)})
                                 Next
@@ -663,12 +665,16 @@ Public Class ExcelPro
                                         rw = index
                                     ElseIf Integer.TryParse(xHead.XlRow, rw) Then
                                         rw = Integer.Parse(xHead.XlRow) - 1
+                                    Else
+                                        rw = -1
                                     End If
 
                                     col = GetColumnDictionary(xHead.XlColumn).Values(0)
                                 Else
                                     If Integer.TryParse(xHead.XlRow, rw) Then
                                         rw = Integer.Parse(xHead.XlRow) - 1
+                                    Else
+                                        rw = -1
                                     End If
 
                                     If xHead.XlColumn.Equals("*") Then
