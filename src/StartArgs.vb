@@ -223,7 +223,7 @@ Module StartArgs
             ' PCDMIS is the import default unless /Q selects QDAS.
             StartParameter("Import") = "PCDMIS" '"PCDMIS" oder "QDAS"
 
-            Select Case ArgFeld(1).ToUpper
+            Select Case "/" & ArgFeld(1).Trim.ToUpper
                 Case "/A"
                     AutoExit = True
                     StartParameter("Import") = "PCDMIS"
@@ -246,22 +246,22 @@ Module StartArgs
                 StartParameter("Export") = "EXCEL"
                 ' Without a slash, IndexOf gives -1, so the whole element is kept.
                 StartParameter("ExcelFile") = ArgFeld(2).Substring(ArgFeld(2).IndexOf("/"c) + 1)
-                Dim ConfigName As String = ArgFeld(3).Substring(ArgFeld(3).IndexOf("/"c) + 1)
+                Dim ConfigName As String = ArgFeld(3).Substring(ArgFeld(3).IndexOf("/"c) + 1).Trim
 
                 Select Case System.IO.Path.GetExtension(ConfigName).ToUpper
                     ' An existing JSON beside the .cfg is used as is. Otherwise the .cfg is
                     ' converted, and the JSON name is only recorded when conversion yields at
                     ' least one report entry.
                     Case ".CFG"
-                        Dim jsonConfigName As String = ConfigName.Replace(".cfg", ".json")
+                        Dim jsonConfigName As String = IO.Path.ChangeExtension(ConfigName, ".json")
                         If Not IO.File.Exists(jsonConfigName) Then
                             ExcelReport = CfgToJson.Mdl_ConvertCfgToJson.Convert(ConfigName)
 
                             If ExcelReport.Report IsNot Nothing AndAlso ExcelReport.Report.Count > 0 Then
-                                StartParameter("ExcelConfig") = ConfigName.Replace(".cfg", ".json")
+                                StartParameter("ExcelConfig") = jsonConfigName
                             End If
                         Else
-                            StartParameter("ExcelConfig") = ConfigName.Replace(".cfg", ".json")
+                            StartParameter("ExcelConfig") = jsonConfigName
                         End If
 
                         AppSettings.ExcelReportSetup.ExcelConfigFile = StartParameter("ExcelConfig").Replace(".cfg", ".json")
@@ -285,7 +285,7 @@ Module StartArgs
                 Dim startIndex As Int32 = 0
                 ' ALO leaves ResultType as it was and adds OOT,CRIT as a second result. Index 5
                 ' then holds the second workbook, so the filter moves to index 6.
-                Select Case ArgFeld(4).Substring(ArgFeld(4).IndexOf("/"c) + 1).ToUpper
+                Select Case ArgFeld(4).Substring(ArgFeld(4).IndexOf("/"c) + 1).Trim.ToUpper
                     Case "ALL"
                         StartParameter("ResultType") = ""
                         startIndex = 5
@@ -311,7 +311,7 @@ Module StartArgs
                 StartParameter("Filter") = "2"
 
                 If Not startIndex = 0 Then
-                    If ArgFeld.Length > startIndex Then StartParameter("Filter") = ChangeFilter(ArgFeld(startIndex).Split("/"c)(1))
+                    If ArgFeld.Length > startIndex Then StartParameter("Filter") = ChangeFilter(ArgFeld(startIndex).Substring(ArgFeld(startIndex).IndexOf("/"c) + 1).Trim)
                 End If
             End If
 
