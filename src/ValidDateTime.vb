@@ -47,9 +47,8 @@ Public Class ValidDateTime
 
                         Valid = True
                         Format = datePattern
-                        ' DateTime is filled by a separate Date.Parse with the same culture rather
-                        ' than taken from date1.
-                        DateTime = Date.Parse(s, culture)
+                        ' DateTime is taken from date1, the value of the exact match.
+                        DateTime = date1
 
                         ' True only when the string holds the time separator but not the date
                         ' separator, e.g. "14:30" with ":" and "/" separators is time-only, while
@@ -75,7 +74,7 @@ Public Class ValidDateTime
                             Valid = True
                             Format = datePattern
                             Culture = cinfo
-                            DateTime = Date.Parse(s, cinfo)
+                            DateTime = date1
 
                             TimeOnly = s.Contains(timeSep) AndAlso Not s.Contains(dateSep)
 
