@@ -37,10 +37,10 @@ Namespace XlGlobal
         Public Function XlReportCell(report As BindingList(Of ReportRange)) As ReportRange
             ' Only entries 11, 12 and 13 are candidates, so the list must hold at least 14
             ' entries, and each candidate with a Cells list needs one cell there. Candidates
-            ' without Cells are dropped, and the rest are ordered by the text of their first
-            ' ColLetter. That is string order, so "AA" comes before "B". Nothing is returned when
+            ' without Cells are dropped, and the rest are ordered by the length and then the text
+            ' of their first ColLetter, so "B" comes before "AA". Nothing is returned when
             ' no candidate is left.
-            Dim result = New ReportRange() {report(11), report(12), report(13)}.Where(Function(x) x IsNot Nothing AndAlso x.Cells IsNot Nothing).OrderBy(Function(l) l.Cells.Item(0).ColLetter).FirstOrDefault
+            Dim result = New ReportRange() {report(11), report(12), report(13)}.Where(Function(x) x IsNot Nothing AndAlso x.Cells IsNot Nothing).OrderBy(Function(l) If(l.Cells.Item(0).ColLetter, String.Empty).Length).ThenBy(Function(l) l.Cells.Item(0).ColLetter).FirstOrDefault
             Return result
         End Function
 
