@@ -232,7 +232,7 @@ Partial Public Class FormFirst
             ' because the AsciiTraces are used to export data to excel in normal mode
             If UsedDimensions(index).Characteristics?.Count > 0 Then
                 ' Some characteristics exist
-                If Not UsedDimensions(index).AsciiTraces?.Count > 0 Then
+                If UsedDimensions(index).AsciiTraces Is Nothing OrElse UsedDimensions(index).AsciiTraces.Count = 0 Then
                     ' No AsciiTraces exist, because we are in hexadisplay mode and the hexadisp mode was switched off.
                     ' Regenerate AsciiTraces from characteristics, which exist, but has no Traces
                     ' GetExcelTraces only regenerate traces for existing characteristics
