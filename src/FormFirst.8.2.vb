@@ -311,10 +311,8 @@ Partial Public Class FormFirst
                         ' An empty separator falls back to ";".
                         If mySeparator = String.Empty Then mySeparator = ";"
                         Dim Traces As List(Of ClsTrace) = myDimensions(ListIndex).AsciiTraces
-                        ' When AsciiTraces is Nothing, "Nothing <= 0" gives Nothing, which If
-                        ' treats as False. GetAsciiTraces is therefore called only for an existing
-                        ' but empty list.
-                        If Traces?.Count <= 0 Then GetAsciiTraces()
+                        ' GetAsciiTraces runs when AsciiTraces is Nothing or an empty list.
+                        If Traces Is Nothing OrElse Traces.Count <= 0 Then GetAsciiTraces()
                         ' This reads the list again from myDimensions rather than the local
                         ' Traces, so it sees whatever the dimension entry holds after
                         ' GetAsciiTraces.
@@ -331,9 +329,11 @@ Partial Public Class FormFirst
                         End If
 
                         Dim asciiHeader As New List(Of String)
-                        For Each asc As Asc_Values In AsciiReport?.OutputValues?.AscValue
-                            asciiHeader.Add(asc.ID)
-                        Next
+                        If AsciiReport?.OutputValues?.AscValue IsNot Nothing Then
+                            For Each asc As Asc_Values In AsciiReport.OutputValues.AscValue
+                                asciiHeader.Add(asc.ID)
+                            Next
+                        End If
 
                         If asciiHeader.Count > 0 Then
                             asciiList.Add(String.Join(mySeparator, asciiHeader))
@@ -447,8 +447,10 @@ Partial Public Class FormFirst
                             msg = LangString("Msg_CantExportAscii")
                             ' The owner form is TopMost so the message is not hidden behind other
                             ' windows.
-                            MessageBox.Show(New Form With {.TopMost = True}, msg, FormTitle(False, False),
-                                        MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            Using owner As New Form With {.TopMost = True}
+                                MessageBox.Show(owner, msg, FormTitle(False, False),
+                                            MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            End Using
                         End If
                     End If
                     StopProgressBar(StStripFirst)
