@@ -238,11 +238,11 @@ Public Class OutFile
     Public Property UseCounter As Boolean
 
     ''' <summary>
-    ''' Joins the name parts with commas, so {"Part","Op"} gives "Part,Op". Name must be
-    ''' assigned first, because String.Join rejects a Nothing array.
+    ''' Joins the name parts with commas, so {"Part","Op"} gives "Part,Op"; an unset Name gives
+    ''' an empty string.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return $"{String.Join(",", Name)}"
+        Return $"{String.Join(",", If(Name, New List(Of String)))}"
     End Function
 
 End Class
