@@ -295,9 +295,10 @@ _XLOPENED:
                                                   Where idChars.Any(Function(t) x.FullID.Equals(x.FullID))
                                                   Select x).ToList
             ' Values are compared by position, so the i-th program characteristic is matched with
-            ' the i-th sheet row. Program values are rounded to 8 places, as WriteIDSheet stored
-            ' them.
+            ' the i-th sheet row, as the report sheets hold them; an ID at another position counts
+            ' as a change. Program values are rounded to 8 places, as WriteIDSheet stored them.
             For i As Integer = CustInt0 To lst.Count - CustInt1
+                If Not idChars(i).FullID.Equals(lst(i).FullID) Then Return True
                 If Not (Math.Round(idChars(i).NOM, 8) = lst(i).NOM) Then Return True
                 If Not (Math.Round(idChars(i).UTOL, 8) = lst(i).UTOL) Then Return True
                 If Not (Math.Round(idChars(i).LTOL, 8) = lst(i).LTOL) Then Return True
