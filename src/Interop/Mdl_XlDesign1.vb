@@ -171,7 +171,7 @@ Friend Module Mdl_XlDesign1
                         ' treats the condition as False; Quit therefore runs only when the
                         ' collection exists and no workbook is left open.
                         If Not XlBooks?.Count > 0 Then XlApp.Quit()
-                    Case Else : XlBook.Close(True)
+                    Case Else : XlBook.Close(False)
                 End Select
             End If
 
@@ -276,8 +276,8 @@ Friend Module Mdl_XlDesign1
     ''' <summary>
     ''' Compares the IDs already in the sheet against the characteristics being exported. It fails,
     ''' after showing a warning, when any characteristic's DisplayID is missing from the sheet list
-    ''' or when oID holds more entries than the sheet list. Only membership is tested, not position:
-    ''' sheet IDs A,B,C against characteristics A,C,D fail on D, while C,B,A against A,B,C pass.
+    ''' or when oID holds more entries than the sheet list, or when the IDs stand in another order:
+    ''' sheet IDs A,B,C against characteristics A,C,D fail on D, and C,B,A against A,B,C fail too.
     ''' </summary>
     Private Function IdSequenceEqual(lstXlID As List(Of String)) As Boolean
         Try
@@ -288,11 +288,14 @@ Friend Module Mdl_XlDesign1
             Dim idsDb = (From x In outputChars.ToList Where Not lstXlID.Any(Function(t) x.DisplayID.Equals(t))).ToList
 
             If idsDb.Count > 0 _
-            Or idsWb.Count > lstXlID.Count Then
+            Or idsWb.Count > lstXlID.Count _
+            Or Not outputChars.Select(Function(x) x.DisplayID).SequenceEqual(lstXlID) Then
                 Dim msg = LangString("Msg_WrongSequence", False)
                 ' The throwaway TopMost form serves as the owner so the warning is not hidden
                 ' behind the Excel window.
-                MessageBox.Show(New Form With {.TopMost = True}, msg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Using owner As New Form With {.TopMost = True}
+                    MessageBox.Show(owner, msg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                End Using
                 Return False
             End If
 
@@ -402,8 +405,9 @@ Friend Module Mdl_XlDesign1
 
             '   Check if sequence of row IDs is still equal ---------------
             row = report(1)
-            ' An existing ID column must contain every exported ID. An empty one, for instance a
-            ' column just inserted, is filled with the current IDs instead of being compared.
+            ' An existing ID column must hold every exported ID in order. An empty one, for
+            ' instance a column just inserted, is filled with the current IDs instead of being
+            ' compared.
             If row.Cells IsNot Nothing AndAlso row.Cells(0).Column > 0 Then
 
                 XlRng = XlSheet(String.Format("{0}{1}:{2}{3}", row.Cells(0).ColLetter, startRow, row.Cells(0).ColLetter, lastRow))
