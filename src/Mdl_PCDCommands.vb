@@ -124,14 +124,14 @@ Module Mdl_PcdCommands
     Public Function GetFeat(feat As String) As String
         If feat Is Nothing Then Return Nothing
         ' Removes bracketed parts that the pattern matches. For example, "PLN1[2]" becomes "PLN1".
-        Return System.Text.RegularExpressions.Regex.Replace(feat, "\[[^\\s]*\]", "")
+        Return System.Text.RegularExpressions.Regex.Replace(feat, "\[[^\s\]]*\]", "")
     End Function
 
     Private Function GetNextId(id As String) As String
         If id Is Nothing Then Return Nothing
         ' Also removes a literal "(*)". For example, "CIR1(*)[3]" becomes "CIR1", the key form
         ' used for the DatumList lookup.
-        Return System.Text.RegularExpressions.Regex.Replace(id, "\([*]\)|\[[^\\s]*\]", "")
+        Return System.Text.RegularExpressions.Regex.Replace(id, "\([*]\)|\[[^\s\]]*\]", "")
     End Function
 
     ''' <summary>
