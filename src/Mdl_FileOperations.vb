@@ -162,7 +162,9 @@ Module Mdl_FileOperations
                 ' wrapped in angle brackets, which is the same form OpenTarget extracts a path
                 ' from.
                 Dim s As String = (exIo.Message + " <" + FilePath + ">").Replace(vbCrLf, "; ")
-                ShowErrorMessage(exIo, s, False)
+                Using owner As New Form With {.TopMost = True}
+                    MessageBox.Show(owner, s, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End Using
             End If
             Return True
         End Try
@@ -204,10 +206,10 @@ Module Mdl_FileOperations
 
                             If sFile.Equals(fileName) Then
 
-                                ' TryParse only validates; the value is then parsed again. Each
-                                ' matching file overwrites iCount, so the value from the last
-                                ' matching file enumerated is the one kept.
-                                If Integer.TryParse(sCount, New Integer) Then iCount = Integer.Parse(sCount)
+                                ' TryParse only validates; the value is then parsed again. iCount
+                                ' keeps the highest counter of all matching files, whatever order
+                                ' they are enumerated in.
+                                If Integer.TryParse(sCount, New Integer) Then iCount = Math.Max(iCount, Integer.Parse(sCount))
                             End If
                         End If
                     Next
