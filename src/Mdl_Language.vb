@@ -144,7 +144,7 @@ Module Mdl_Language
 
             cb.DataSource = Nothing
             ' Only the localized texts become items. RewriteAsciiCbItems later turns a chosen text
-            ' back into a number through its position in Items.
+            ' back into a number through its position in this list.
             cb.DataSource = lvs.Values.ToList
         Catch exc As Exception
             exc.WriteErrorMessage(True, "SetAsciiCb", MessageBoxIcon.Hand)
@@ -390,10 +390,12 @@ Module Mdl_Language
 
             For i As Integer = 0 To dgv.RowCount - 1
                 If CStr(dgv(0, i).Value) <> String.Empty Then
-                    ' The index of the chosen text in Items equals the DgvAsciiCb suffix only
-                    ' while the suffixes run 0, 1, 2 without gaps. A text not found in Items gives
-                    ' -1.
-                    Dim ID As Integer = CType(dgv.Columns(0), DataGridViewComboBoxColumn).Items.IndexOf(dgv.Rows(i).Cells(0).Value)
+                    ' The index of the chosen text in the column's list equals the DgvAsciiCb
+                    ' suffix only while the suffixes run 0, 1, 2 without gaps. A text not found
+                    ' gives -1. SetAsciiCb fills the column through DataSource, which leaves Items
+                    ' empty, so the text is looked up in the DataSource list.
+                    Dim cb As DataGridViewComboBoxColumn = CType(dgv.Columns(0), DataGridViewComboBoxColumn)
+                    Dim ID As Integer = If(TypeOf cb.DataSource Is List(Of String), CType(cb.DataSource, List(Of String)).IndexOf(CStr(dgv.Rows(i).Cells(0).Value)), cb.Items.IndexOf(dgv.Rows(i).Cells(0).Value))
 
                     ' Rows beyond the current AscValue count append a new entry that carries both
                     ' Num and ID. Existing entries get only their ID replaced with the
