@@ -139,7 +139,9 @@ Public Class CustomRadioButton
                         graphic.FillEllipse(checkBrush, checkRect)
                     Else
                         If Me.uncheckedSolidStyleField Then
-                            graphic.FillEllipse(New SolidBrush(col2), radioRect)
+                            Using uncheckedBrush As New SolidBrush(col2)
+                                graphic.FillEllipse(uncheckedBrush, radioRect)
+                            End Using
                         Else
                             ' The pen is reused for the unchecked outline, so its colour is
                             ' switched here.
@@ -210,8 +212,8 @@ Public Class CustomTextBox
             Return myBorderSize
         End Get
         Set(value As Integer)
-            ' Takes effect on the next paint, since this setter does not repaint.
             myBorderSize = value
+            Me.Refresh()
         End Set
     End Property
 
