@@ -114,6 +114,51 @@ Public Class ImportExportTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' On a system whose culture writes decimals with a comma, the dot of the file's keyed values
+    ''' is still the decimal point.
+    ''' </summary>
+    <Fact>
+    Public Sub QdasKeyValuesAreReadUnderACommaCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Using form = NewMainWindow()
+                Dim file = Path.Combine(NewTempFolder(), "part.dfq")
+                IO.File.WriteAllLines(file, QdasHeader.Concat({"K0001/1 10.05", "K0001/2 25.08"}))
+
+                Import(form, ImportType.QDAS, file)
+
+                Dim d1 = AllDimensions(0).Characteristics(0)
+                Assert.Equal({10.0, -0.1, 0.2, 10.05}, {d1.NOM, d1.LTOL, d1.UTOL, d1.MEAS})
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' K2004 = 1 shifts the fields after the value by two; a value row whose piece has no such
+    ''' fields still gives every characteristic its value, without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub QdasValueRowWithK2004IsReadWhole()
+        Using form = NewMainWindow()
+            Dim file = Path.Combine(NewTempFolder(), "part.dfq")
+            IO.File.WriteAllLines(file, QdasHeader.Concat({"K2004/1 1", QdasValues("10.05", "25.08")}))
+
+            Dim boxes As New List(Of String)
+            Using closer As New Timer With {.Interval = 200}
+                AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
+                closer.Start()
+                Import(form, ImportType.QDAS, file)
+            End Using
+
+            Assert.Empty(boxes)
+            Assert.Equal({10.05, 25.08}, AllDimensions(0).Characteristics.Select(Function(c) c.MEAS))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub QuindosFileIsImported()
         Using form = NewMainWindow()
@@ -195,6 +240,36 @@ Public Class ImportExportTests
                 String.Join(";", columns("ID"), columns("NOM"), columns("MEAS"), columns("OOT")),
                 "D1;10.000;10.050;0.000",
                 "L1;25.000;25.080;0.030"}, IO.File.ReadAllLines(written))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' With the counter on, the next report follows the highest one already in the folder, in
+    ''' whatever order the folder lists them, and overwrites none.
+    ''' </summary>
+    <Fact>
+    Public Sub AsciiReportCounterFollowsHighestReportInFolder()
+        Using form = NewMainWindow()
+            Dim file = Path.Combine(NewTempFolder(), "part.dfq")
+            IO.File.WriteAllLines(file, QdasHeader.Concat({QdasValues("10.05", "25.08")}))
+            Import(form, ImportType.QDAS, file)
+            Dim outFolder = Path.Combine(NewTempFolder(), "X:\out")
+            Directory.CreateDirectory(outFolder)
+            For Each n In {"0001", "0002", "0005", "0003", "0004"}
+                IO.File.WriteAllText(Path.Combine(outFolder, $"Bracket_A-123_{n}.csv"), n)
+            Next
+            AsciiReport = New AsciiDesign With {.ConfigType = ConfigType.ASCII}
+            AsciiReport.OutputFile.Path = outFolder
+            AsciiReport.OutputFile.Name = New List(Of String) From {LangString("CbAscOutputFileNameItem0"), LangString("CbAscOutputFileNameItem1")}
+            AsciiReport.OutputFile.UseCounter = True
+            AsciiReport.OutputValues.AscValue.Add(New Asc_Values With {.ID = DescriptAscReportDesign()("ID")})
+            LicenseValid = True
+            AppSettings.Export = ExportType.ASCII
+
+            CallPrivate(form, "ExportAscii", False)
+
+            Assert.Equal("0005", IO.File.ReadAllText(Path.Combine(outFolder, "Bracket_A-123_0005.csv")))
+            Assert.True(IO.File.Exists(Path.Combine(outFolder, "Bracket_A-123_0006.csv")))
         End Using
     End Sub
 
@@ -321,6 +396,24 @@ Public Class ImportExportTests
         Assert.Equal({"Operator", "Machine"}, fields.Select(Function(f) f.Name))
         Assert.Equal({"*1", "2"}, fields.Select(Function(f) f.XlRow))
         Assert.Equal({"H", "I"}, fields.Select(Function(f) f.XlColumn))
+    End Sub
+
+    ''' <summary>
+    ''' The measured values' column (line 7) is taken only when line 7 itself is in use, and a
+    ''' class-hit line marked notused in lower case is left out.
+    ''' </summary>
+    <Fact>
+    Public Sub CfgLinesNotInUseAreLeftOut()
+        ResetProgramState()
+        Dim cfg = Path.Combine(NewTempFolder(), "sheet.cfg")
+        Dim lines = CfgLines("0")
+        lines(6) = "D" : lines(17) = "notused"
+        File.WriteAllLines(cfg, lines)
+
+        Dim design = CfgToJson.Convert(cfg)
+
+        Assert.False(design.Report(XlPropName.Actual).Use)
+        Assert.Equal("E,F", design.Report(16).Column)
     End Sub
 
     ''' <summary>

@@ -171,6 +171,27 @@ Public Class InteropExportTests
         Assert.Equal(20.3, Number(renewed.GetSheet("Excel_Report_1.1"), "D6"))
     End Sub
 
+    ''' <summary>
+    ''' X and Y of one position share nominal and tolerances; the next program lists Y first. The
+    ''' report rows keep their IDs, so the program counts as changed and goes to a new workbook.
+    ''' </summary>
+    <Fact>
+    Public Sub DefaultDesignReorderedProgramStartsNewWorkbook()
+        Dim book As String = NewTemplate("Report.xlsx")
+        UseDesign(XlDirection.Row, XlDesignType.Default,
+                  {XlPropName.ID, "B", ""}, {XlPropName.Skipped, "A", "5-9"}, {XlPropName.Actual, "D-F", ""})
+        LoadPart()
+        With UsedCharList(1) : .NOM = 10 : .UTOL = 0.1 : .LTOL = -0.1 : End With
+        Export(book)
+        Swap(0, 1)
+
+        Export(book)
+
+        Assert.Null(Cell(ReadBook(book).GetSheet("Excel_Report_1.1"), "E5"))
+        Dim renewed = ReadBook(Assert.Single(Directory.GetFiles(folder, "Report_ID_*.xlsx")))
+        Assert.Equal({"D2.Y", "D1.X"}, {Text(renewed.GetSheet("Excel_Report_1.1"), "B5"), Text(renewed.GetSheet("Excel_Report_1.1"), "B6")})
+    End Sub
+
 #End Region
 
 #Region "Design 1 (J17, J24)"
@@ -271,6 +292,32 @@ TRACEFIELD TRACE_NAME=RUN TRACE_VALUE=1")
         Else
             Assert.Equal(10.07, Number(sheet, written))
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The sheet's IDs stand in another order than the characteristics: the warning is shown and
+    ''' nothing is written beside the wrong IDs.
+    ''' </summary>
+    <Fact>
+    Public Sub Design1RefusesIdsInAnotherOrder()
+        Dim book As String = NewTemplate("Report.xlsx")
+        UseDesign(XlDirection.Row, XlDesignType.XlDesign1,
+                  {XlPropName.ID, "B", ""}, {XlPropName.Skipped, "A", "5"}, {XlPropName.Actual, "D", ""}, {XlPropName.DEV, "E", ""})
+        LoadPart()
+        Export(book)
+        Swap(0, 1)
+
+        Dim boxes As New List(Of String)
+        Using closer As New Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
+            closer.Start()
+            Export(book)
+        End Using
+
+        Assert.Equal({LangString("Msg_WrongSequence", False)}, boxes)
+        Dim sheet = ReadBook(book).GetSheet("Master")
+        Assert.Equal({"D1.X", "D2.Y"}, {Text(sheet, "B5"), Text(sheet, "B6")})
+        Assert.Null(Cell(sheet, "F5"))
     End Sub
 
 #End Region
@@ -418,6 +465,15 @@ DIMENSION ID=D3 AXIS=D NOMINAL=5 MEASURED=4.98 PLUS_TOL=0.05 MINUS_TOL=-0.05
             .NOM = nom, .MEAS = meas, .UTOL = utol, .LTOL = ltol, .DEV = meas - nom,
             .Marked = True, .Selected = True, .Quantity = quantity, .StrDate = "24.03.2025", .StrTime = "10:15:00"}
     End Function
+
+    ''' <summary>Swaps two characteristics of the part, as a program that lists them the other way.</summary>
+    Private Shared Sub Swap(i As Integer, j As Integer)
+        Dim chars = AllDimensions(0).Characteristics
+        Dim c As Characteristic = chars(i)
+        chars(i) = chars(j)
+        chars(j) = c
+        UsedCharList = chars.ToList
+    End Sub
 
     ''' <summary>What UseExcelFile does once the file dialog has given the workbook.</summary>
     Private Sub Export(file As String)

@@ -164,6 +164,23 @@ Public Class MainWindowTests
         Assert.Equal("E1", PropertyValue(form, 1))
     End Sub
 
+    ''' <summary>
+    ''' "d" matches several cells of each row; Enter goes D1, D2 and then starts again at D1.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchBoxEnterCyclesThroughTheMatchingRows()
+        Dim form = ShowMainWindow()
+        ImportParts(form, False)
+        Dim box = form.TbSearch
+
+        box.Text = "d"
+        Run(box, "OnKeyPress", New KeyPressEventArgs("d"c))
+        For Each id In {"D1", "D2", "D1"}
+            Run(box, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            Assert.Equal(id, PropertyValue(form, 1))
+        Next
+    End Sub
+
     <Fact>
     Public Sub CtrlFOpensTheSearchWindowWhichFindsTheCharacteristic()
         Dim form = ShowMainWindow()

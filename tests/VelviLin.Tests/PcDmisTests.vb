@@ -150,6 +150,30 @@ DIMENSION ID=LOC4 DIM_TYPE=LOCATION FEATURE=CIR4 AXIS=Z NOMINAL=0 MEASURED=0.002
         End Using
     End Sub
 
+    ' A While (IF_GOTO mode 1 to GOTO mode 1) or Do-Until loop (GOTO mode 2 to IF_GOTO mode 2) that
+    ' follows a dimension is read pass by pass in mode 2, like a counted loop.
+    <Theory>
+    <InlineData("IF_GOTO_COMMAND MODE_TYPE=1", "GOTO_COMMAND MODE_TYPE=1")>
+    <InlineData("GOTO_COMMAND MODE_TYPE=2", "IF_GOTO_COMMAND MODE_TYPE=2")>
+    Public Sub ImportReadsEachPassOfAWhileOrDoLoop(loopStart As String, loopEnd As String)
+        OpenPartProgram($"PART_HEADER PARTNAME=Plate
+FEATURE ID=CIR1
+DIMENSION ID=LOC1 DIM_TYPE=LOCATION FEATURE=CIR1 AXIS=X NOMINAL=10 MEASURED=10.02 PLUS_TOL=0.1 MINUS_TOL=-0.1
+{loopStart}
+FEATURE ID=CIR2
++
+DIMENSION ID=DIA2 DIM_TYPE=DIAMETER FEATURE=CIR2 AXIS=D NOMINAL=8 MEASURED=8.01 PLUS_TOL=0.05 MINUS_TOL=-0.05
++ MEASURED=8.03
+{loopEnd}
+")
+        AppSettings.PCDMIS.PcdCmdMode = 2
+        Using form As New FormFirst
+            LeftClick(form.PbImportPcd)
+
+            Assert.Equal("LOC1.X DIA2[1].D DIA2[2].D", Read())
+        End Using
+    End Sub
+
     ' The minus tolerance comes with its sign, for a dimension and, with minus tolerances shown as
     ' negative, for an FCF size command: 10.02 for 10 +0.1/-0.1 (or +0.05/-0.05) is good (class 1),
     ' 4.85 for 5 +0.1/-0.1 and 9.9 for 10 +0.05/-0.05 lie 0.05 below their lower limit (class 3).
@@ -201,6 +225,23 @@ ASME_SIZE_COMMAND ID=SIZE2 DIM_TYPE=DIAMETER AXIS=D NOMINAL=10 MEASURED=9.9 PLUS
             Assert.Equal(AllDimensions(0).Characteristics.Count, form.DgvCharacteristics.RowCount)
             Assert.Equal(LangString("Status_PcdEndExecution"), form.StatusFirst.Text)
             Assert.True(form.PbImportPcd.Enabled)
+        End Using
+    End Sub
+
+    ' In mode 2 a dimension that did not run is added as skipped also when it is not the first of
+    ' its stretch of the part program: its one run is read.
+    <Fact>
+    Public Sub OnlineAddsEachDimensionThatDidNotRun()
+        OpenPartProgram("PART_HEADER PARTNAME=Plate
+FEATURE ID=CIR1
+DIMENSION ID=LOC1 DIM_TYPE=LOCATION FEATURE=CIR1 AXIS=X NOMINAL=10 MEASURED=10.02 PLUS_TOL=0.1 MINUS_TOL=-0.1
+DIMENSION ID=LOC2 DIM_TYPE=LOCATION FEATURE=CIR1 MARKED=0 AXIS=Y NOMINAL=5 MEASURED=5.01 PLUS_TOL=0.1 MINUS_TOL=-0.1
+")
+        AppSettings.PCDMIS.PcdCmdMode = 2
+        Using form As New FormFirst
+            RunOnline(form)
+
+            Assert.Equal("LOC1.X LOC2.Y*", Read())
         End Using
     End Sub
 

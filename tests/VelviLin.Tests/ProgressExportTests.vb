@@ -198,6 +198,27 @@ Public Class ProgressExportTests
     End Sub
 
     ''' <summary>
+    ''' By column, the ID row given with the characteristics' columns (B-D, row 3) takes the IDs in
+    ''' that row.
+    ''' </summary>
+    <Fact>
+    Public Sub DefaultByColumnWritesIdsIntoTheRowGivenWithTheirColumns()
+        Dim form = NewForm()
+        NewDesign(XlDesignType.Default, XlDirection.Column)
+        Place(XlPropName.Skipped, "B-E", "2")
+        Place(XlPropName.ID, "B-D", "3")
+        Place(XlPropName.Actual, "", "6-8")
+        LoadPart(form)
+        Dim file = MakeTemplate(NewTempFolder(), "Master")
+
+        ExportExcel(form, file)
+
+        Dim rep = ReadBook(file).GetSheet(ReportSheet(1, 1))
+        Assert.Equal(New Object() {"D1", "D2", "D3"}, Values(rep, "B3", "C3", "D3"))
+        Assert.Null(Value(rep, "B4"))
+    End Sub
+
+    ''' <summary>
     ''' By column, a run that finds every run row taken opens the next report sheet and writes its
     ''' date and values into that sheet's first run rows.
     ''' </summary>
@@ -348,6 +369,26 @@ Public Class ProgressExportTests
     End Sub
 
     ''' <summary>
+    ''' A header trace holding a date and time is written as that date and time.
+    ''' </summary>
+    <Fact>
+    Public Sub DateTraceIsWrittenAsItsDate()
+        Dim form = NewForm()
+        NewDesign(XlDesignType.Default, XlDirection.Row)
+        Place(XlPropName.Skipped, "A", "5-9")
+        Place(XlPropName.ID, "B", "")
+        Place(XlPropName.Actual, "F", "")
+        ExcelReport.TraceFields.HeaderTraceFields.Add(New XlHeaderTraceField With {.Name = "Date", .XlColumn = "B", .XlRow = "2", .Use = True})
+        LoadPart(form)
+        FileTraces(0).Add(New ClsTrace With {.Name = "Date", .Value = "01/03/2024 10h15"})
+        Dim file = MakeTemplate(NewTempFolder(), "Master")
+
+        ExportExcel(form, file)
+
+        Assert.Equal(New Date(2024, 3, 1, 10, 15, 0), Date.FromOADate(CDbl(Value(ReadBook(file).GetSheet(ReportSheet(1, 1)), "B2"))))
+    End Sub
+
+    ''' <summary>
     ''' Design 1 without date and time, by row: the IDs are written once, and each export takes the
     ''' next free measurement slot (two columns: MEAS and DEV) in the user's own sheet.
     ''' </summary>
@@ -382,6 +423,39 @@ Public Class ProgressExportTests
         Assert.Equal(20.3 - 20.0, Value(sh, "F5"))
         Assert.Null(Value(sh, "G4"))
         Assert.Null(Value(sh, "A7"))
+    End Sub
+
+    ''' <summary>
+    ''' The next part lists D2 before D1: the sheet's IDs stand in another order, so the warning is
+    ''' shown and nothing is written beside the wrong IDs.
+    ''' </summary>
+    <Fact>
+    Public Sub Design1RefusesIdsInAnotherOrder()
+        Dim form = NewForm()
+        NewDesign(XlDesignType.XlDesign1, XlDirection.Row)
+        ExcelReport.SheetName = "Measures"
+        Place(XlPropName.Skipped, "A", "4")
+        Place(XlPropName.ID, "A", "")
+        Place(XlPropName.Actual, "C", "")
+        LoadPart(form)
+        Dim file = MakeTemplate(NewTempFolder(), "Measures")
+        ExportExcel(form, file)
+        Dim chars = AllDimensions(0).Characteristics
+        chars.Insert(0, chars(1))
+        chars.RemoveAt(2)
+        UsedCharList = chars.ToList
+
+        Dim boxes As New List(Of String)
+        Using closer As New Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
+            closer.Start()
+            ExportExcel(form, file)
+        End Using
+
+        Assert.Equal({LangString("Msg_WrongSequence", False)}, boxes)
+        Dim sh = ReadBook(file).GetSheet("Measures")
+        Assert.Equal(New Object() {"D1", "D2"}, Values(sh, "A4", "A5"))
+        Assert.Null(Value(sh, "D4"))
     End Sub
 
     <Fact>

@@ -132,6 +132,20 @@ Public Class SettingsPageTests
         Assert.Equal("10.02000", PropertyValue(form, 4))
     End Sub
 
+    ''' <summary>
+    ''' With the grid filtered to the out-of-tolerance D2, new decimal places show D2, not D1.
+    ''' </summary>
+    <Fact>
+    Public Sub DecimalPlacesShowTheFilteredRowsCharacteristic()
+        Dim form = ShowSettingsPage()
+        ImportParts(form, False)
+        form.ChbAlwaysAll.CheckState = CheckState.Unchecked
+        Run(form, "PbAmpel_Click", form.PbOOT, EventArgs.Empty)
+
+        form.CbDecimalPlaces.SelectedIndex = 5
+        Assert.Equal("5.30000", PropertyValue(form, 4))
+    End Sub
+
     <Fact>
     Public Sub BatchWindowShowsTheStartParametersOfTheRun()
         Dim form = ShowSettingsPage()
@@ -313,6 +327,75 @@ Public Class SettingsPageTests
         Run(form, "RbDimInColumns_MouseDown", form.RbDimInColumns, LeftClick)
         Assert.Equal(XlDirection.Column, ExcelReport.ReportFormat)
         Assert.True(form.RbDimInColumns.Checked)
+    End Sub
+
+    ''' <summary>
+    ''' A report column cell edited to a single "-" is emptied without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportCellOfOneSignIsEmptied()
+        Dim form = ShowSettingsPage()
+        Dim grid = form.DgvReportData
+        Dim column = form.DgvReportDataCol3.Index
+
+        Dim boxes As New List(Of String)
+        Using closer As New Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
+            closer.Start()
+            ClickCell(grid, column, 0)
+            ' F2 opens the cell; Mono opens it on a typed letter or digit only.
+            Run(grid, "WndProc", Message.Create(grid.Handle, &H100, New IntPtr(Keys.F2), IntPtr.Zero))
+            Run(grid, "WndProc", Message.Create(grid.Handle, &H102, New IntPtr(AscW("-"c)), IntPtr.Zero))
+            ClickCell(grid, column, 1)
+        End Using
+
+        Assert.Empty(boxes)
+        Assert.Equal("", ExcelReport.Report(0).Column)
+    End Sub
+
+    ''' <summary>
+    ''' Settings that still name an older .cfg whose .json lies beside it start with that .json's
+    ''' design.
+    ''' </summary>
+    <Fact>
+    Public Sub StoredCfgWithItsJsonStartsWithTheJsonDesign()
+        Dim folder = NewTempFolder()
+        Dim design As New ExcelDesign With {.ConfigType = ConfigType.EXCEL, .ReportFormat = XlDirection.Column}
+        For Each prop As XlPropName In [Enum].GetValues(GetType(XlPropName))
+            design.Report.Add(New Excel_Report With {.Name = prop})
+        Next
+        JsonHandling.WriteJsonFile(Path.Combine(folder, "sheet.json"), design)
+        Dim settings = JsonHandling.GetAppSettings(Nothing, True)
+        settings.EXCEL.ExcelConfigFile = Path.Combine(folder, "sheet.cfg")
+        JsonHandling.WriteJsonFile(Path.Combine(folder, "Settings_VelviLin.json"), New Root(settings))
+
+        Dim form = ShowSettingsPage(folder)
+
+        Assert.Equal(Path.Combine(folder, "sheet.json"), form.TbXlConfigFile.Text)
+        Assert.Equal(XlDirection.Column, ExcelReport.ReportFormat)
+        Assert.True(form.RbDimInColumns.Checked)
+    End Sub
+
+    ''' <summary>
+    ''' A dropped design of another type is refused with a message and the loaded ASCII design
+    ''' stays.
+    ''' </summary>
+    <Fact>
+    Public Sub DroppedExcelDesignLeavesTheAsciiDesign()
+        Dim form = ShowSettingsPage(SettingsWithAsciiDesign())
+        Dim designFile = Path.Combine(NewTempFolder(), "sheet.json")
+        JsonHandling.WriteJsonFile(designFile, New ExcelDesign With {.ConfigType = ConfigType.EXCEL})
+
+        Dim boxes As New List(Of String)
+        Using closer As New Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
+            closer.Start()
+            Run(form, "AsciiConfig_DragDrop", form.TbAsciiConfigFile, New DragEventArgs(New DataObject(DataFormats.FileDrop, {designFile}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None))
+        End Using
+
+        Assert.Single(boxes)
+        Assert.Equal(ConfigType.ASCII, AsciiReport.ConfigType)
+        Assert.Equal("K1001", AsciiReport.HeaderTraceFields.eg(0).Name)
     End Sub
 
     <Fact>

@@ -39,6 +39,21 @@ Public Class StartParameterTests
         Assert.Empty(boxes)
     End Sub
 
+    ''' <summary>
+    ''' QdasMeasNum 1-2 of three series: the third series' values stay out of the second part.
+    ''' </summary>
+    <Fact>
+    Public Sub QdasMeasNumLeavesTheOtherSeriesOut()
+        Dim file = QdasFile()
+        IO.File.AppendAllLines(file, {"K0001/1 10.02", "K0001/2 20.1", "K0001/1 10.08", "K0001/2 20.9"})
+
+        Start("Import:QDAS", $"QdasFile:{file}", "QdasMeasNum:1-2", "AutoExit")
+
+        Assert.Equal({10.02, 20.1}, AllDimensions(1).Characteristics.Select(Function(c) c.MEAS))
+        Assert.True(form.IsDisposed)
+        Assert.Empty(boxes)
+    End Sub
+
     <Fact>
     Public Sub QdasFileToExcelWithJsonConfig()
         Dim template = Workbook("template.xlsx")
