@@ -24,12 +24,12 @@ Module Mdl_XlGeneral
     ''' </summary>
     Public Function ExcelInstalled() As Boolean
         Try
-            Dim regKeyApp As RegistryKey
-            regKeyApp = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
-            Dim regKeyAppVer As RegistryKey
-            regKeyAppVer = regKeyApp.OpenSubKey("CurVer", False)
-            Dim curVer = regKeyAppVer.GetValue("").ToString
-            Return curVer IsNot Nothing
+            Using regKeyApp As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                Using regKeyAppVer As RegistryKey = regKeyApp.OpenSubKey("CurVer", False)
+                    Dim curVer = regKeyAppVer.GetValue("").ToString
+                    Return curVer IsNot Nothing
+                End Using
+            End Using
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)
         End Try
@@ -77,7 +77,9 @@ Module Mdl_XlGeneral
                 Return xFile
             End If
         Catch nullEx As UnauthorizedAccessException
-            MessageBox.Show(New Form With {.TopMost = True}, nullEx.Message, mName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Using owner As New Form With {.TopMost = True}
+                MessageBox.Show(owner, nullEx.Message, mName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Using
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)
         End Try
@@ -97,7 +99,7 @@ Module Mdl_XlGeneral
                 ' The first sheet is renamed to MasterSheet before the first save.
                 XlSheet.Name = MasterSheet
                 Dim xExt As String = IO.Path.GetExtension(xFile)
-                Select Case xExt
+                Select Case xExt.ToLower
                     Case ".xls"
                         XlBook.SaveAs(xFile, XlFileFormat.xlExcel8)
                     Case ".xlsx"
@@ -140,7 +142,9 @@ Module Mdl_XlGeneral
                     ' function still returns False.
                     If IsBookOpenEx(xlsBook) Then
                         Dim msg As String = LangString("Msg_FileInUse")
-                        MessageBox.Show(New Form With {.TopMost = True}, msg.Replace("{0}", xlsBook), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Using owner As New Form With {.TopMost = True}
+                            MessageBox.Show(owner, msg.Replace("{0}", xlsBook), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        End Using
                     End If
                 End If
             End If
@@ -494,6 +498,7 @@ Module Mdl_XlGeneral
     ''' </summary>
     Public Function CanOpenWb(sFile As String) As Boolean
         Try
+            XlBook = Nothing
             Try
                 XlBook = XlApp.Workbooks.Open(sFile)
             Catch ex As Exception
