@@ -154,7 +154,7 @@ Module Mdl_Language
     Public Function DescriptAscReportDesign() As Dictionary(Of String, String)
         Try
             With My.Resources.ResourceManager
-                Dim ael As String = "DgvAsciiCb"
+                Dim keyPrefix As String = "DgvAsciiCb"
                 Dim culture As CultureInfo = CultureInfo.CreateSpecificCulture(UICultureName)
                 ' GetResourceSet with tryParents returns the first resource set found along the
                 ' fallback chain, without merging it with the neutral one. The numeric OrderBy
@@ -163,14 +163,14 @@ Module Mdl_Language
                 ' dictionary.
                 Dim cultureValues = .GetResourceSet(culture, True, True).
                                     OfType(Of DictionaryEntry).
-                                    Where(Function(x) x.Key.ToString().StartsWith(ael) AndAlso
-                                                      x.Key.ToString().Length > ael.Length).
-                                    OrderBy(Function(x) CInt(x.Key.ToString.Substring(ael.Length)))
+                                    Where(Function(x) x.Key.ToString().StartsWith(keyPrefix) AndAlso
+                                                      x.Key.ToString().Length > keyPrefix.Length).
+                                    OrderBy(Function(x) CInt(x.Key.ToString.Substring(keyPrefix.Length)))
 
                 ' For "DgvAsciiCb3" the suffix 3 is cast to AscPropName, and the enum's ToString
                 ' yields the member name, or "3" if no member has that value.
                 Return cultureValues.
-                        ToDictionary(Function(k) CType(CInt(k.Key.ToString.Substring(ael.Length)), AscPropName).ToString,
+                        ToDictionary(Function(k) CType(CInt(k.Key.ToString.Substring(keyPrefix.Length)), AscPropName).ToString,
                                      Function(v) v.Value.ToString)
             End With
         Catch exc As Exception
@@ -335,16 +335,16 @@ Module Mdl_Language
     Private Function DescriptCharProperties() As Dictionary(Of Integer, String)
         Try
             With My.Resources.ResourceManager
-                Dim agl As String = "DgvCharProp"
+                Dim keyPrefix As String = "DgvCharProp"
                 Dim culture As CultureInfo = CultureInfo.CreateSpecificCulture(UICultureName)
                 Dim cultureValues = .GetResourceSet(culture, True, True).
                                     OfType(Of DictionaryEntry).
-                                    Where(Function(x) x.Key.ToString().StartsWith(agl) AndAlso
-                                                      x.Key.ToString().Length > agl.Length).
-                                    OrderBy(Function(x) CInt(x.Key.ToString.Substring(agl.Length)))
+                                    Where(Function(x) x.Key.ToString().StartsWith(keyPrefix) AndAlso
+                                                      x.Key.ToString().Length > keyPrefix.Length).
+                                    OrderBy(Function(x) CInt(x.Key.ToString.Substring(keyPrefix.Length)))
 
                 Return cultureValues.
-                        ToDictionary(Function(k) CInt(k.Key.ToString.Substring(agl.Length)),
+                        ToDictionary(Function(k) CInt(k.Key.ToString.Substring(keyPrefix.Length)),
                                      Function(v) v.Value.ToString)
             End With
         Catch exc As Exception
@@ -361,17 +361,17 @@ Module Mdl_Language
     Public Function DescriptXlReportDesign() As Dictionary(Of String, String)
         Try
             With My.Resources.ResourceManager
-                Dim axl As String = "DgvReportDataLabel"
+                Dim keyPrefix As String = "DgvReportDataLabel"
                 Dim culture As CultureInfo = CultureInfo.CreateSpecificCulture(UICultureName)
 
                 Dim cultureValues = .GetResourceSet(culture, True, True).
                                     OfType(Of DictionaryEntry).
-                                    Where(Function(x) x.Key.ToString().StartsWith(axl) AndAlso
-                                                      x.Key.ToString().Length > axl.Length).
-                                    OrderBy(Function(x) CInt(x.Key.ToString.Substring(axl.Length)))
+                                    Where(Function(x) x.Key.ToString().StartsWith(keyPrefix) AndAlso
+                                                      x.Key.ToString().Length > keyPrefix.Length).
+                                    OrderBy(Function(x) CInt(x.Key.ToString.Substring(keyPrefix.Length)))
 
                 Return cultureValues.
-                        ToDictionary(Function(k) CType(CInt(k.Key.ToString.Substring(axl.Length)), XlPropName).ToString,
+                        ToDictionary(Function(k) CType(CInt(k.Key.ToString.Substring(keyPrefix.Length)), XlPropName).ToString,
                                      Function(v) v.Value.ToString)
             End With
         Catch exc As Exception
