@@ -243,16 +243,15 @@ Module Mdl_Language
     Public Function GetResourceStrings(resStr As String, Optional ByVal neutral As Boolean = False) As Dictionary(Of String, String)
         Try
             With My.Resources.ResourceManager
-                Dim ael As String = resStr
                 ' neutral = True reads the invariant resources, otherwise a specific culture is
                 ' created from UICultureName.
                 Dim culture As CultureInfo = If(neutral = True, CultureInfo.InvariantCulture, CultureInfo.CreateSpecificCulture(UICultureName))
 
                 Dim cultureValues = .GetResourceSet(culture, True, True).
                                     OfType(Of DictionaryEntry).
-                                    Where(Function(x) x.Key.ToString().StartsWith(ael) AndAlso
-                                                      x.Key.ToString().Length > ael.Length).
-                                    OrderBy(Function(x) CInt(x.Key.ToString.Substring(ael.Length)))
+                                    Where(Function(x) x.Key.ToString().StartsWith(resStr) AndAlso
+                                                      x.Key.ToString().Length > resStr.Length).
+                                    OrderBy(Function(x) CInt(x.Key.ToString.Substring(resStr.Length)))
 
                 ' Unlike the other builders, this keeps the full resource key, for example
                 ' "DgvTracesCb1", as the dictionary key.
