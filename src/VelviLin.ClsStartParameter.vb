@@ -257,34 +257,34 @@ Public Class ClsStartParameter
 
       If p.Length > 3 AndAlso p(3) IsNot Nothing Then
 
-        ' haz is the index of the filter argument: 4 normally, 5 for ALO because p(4) holds the
-        ' second Excel file.
-        Dim haz As Integer = 0
+        ' The filter argument is p(4) normally, p(5) for ALO because p(4) holds the second Excel
+        ' file.
+        Dim filterIndex As Integer = 0
         Select Case p(3).Substring(p(3).IndexOf("/") + 1).ToUpper
 
           Case "ALL"
-            haz = 4
+            filterIndex = 4
 
           Case "ALO"
-            haz = 5
+            filterIndex = 5
             sp.SecondResultType = "OOT,CRIT"
             If p.Length > 4 AndAlso Not String.IsNullOrEmpty(p(4)) AndAlso File.Exists(p(4)) Then
               sp.SecondExcelFile = p(4)
             End If
 
           Case "OOT"
-            haz = 4
+            filterIndex = 4
             sp.ResultType = "OOT"
           Case Else
-            haz = 4
+            filterIndex = 4
         End Select
         ' BOTH applies once a result option is present and is replaced only when the filter
         ' argument exists; e.g. six arguments with ALO read p(5), where /3 gives STAT.
         sp.Filter = FilterType.BOTH
-        If haz > 0 AndAlso p.Length > haz Then
+        If filterIndex > 0 AndAlso p.Length > filterIndex Then
           ' Split takes the text after the first slash, so an argument without one throws and the
           ' catch returns defaults.
-          sp.Filter = ChangeFilter(p(haz).Split("/"c)(1))
+          sp.Filter = ChangeFilter(p(filterIndex).Split("/"c)(1))
         End If
       End If
 
