@@ -287,10 +287,10 @@ _XLOPENED:
                 irng.Xrng.Add(tmp)
             Next
             ' Any program FullID missing from the sheet counts as a change.
-            Dim bwdot As List(Of Characteristic) = (From x In idChars.ToList
-                                                    Where Not irng.Xrng.Any(Function(t) x.FullID.Equals(t.FullID))
-                                                    Select x).ToList
-            If bwdot.Count > CustInt0 Then Return True
+            Dim missingChars As List(Of Characteristic) = (From x In idChars.ToList
+                                                           Where Not irng.Xrng.Any(Function(t) x.FullID.Equals(t.FullID))
+                                                           Select x).ToList
+            If missingChars.Count > CustInt0 Then Return True
             Dim lst As List(Of Characteristic) = (From x In irng.Xrng
                                                   Where idChars.Any(Function(t) x.FullID.Equals(x.FullID))
                                                   Select x).ToList
