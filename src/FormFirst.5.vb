@@ -350,9 +350,9 @@ Partial Public Class FormFirst
 
         Select Case menuPicture.Enabled
             Case True
-                menuPicture.Image = CType(RecolorImage(menuPicture.Image, Color.DimGray, Color.White), Image)
+                menuPicture.Image = RecolorImage(menuPicture.Image, Color.DimGray, Color.White)
             Case Else
-                menuPicture.Image = CType(RecolorImage(menuPicture.Image, Color.White, Color.DimGray), Image)
+                menuPicture.Image = RecolorImage(menuPicture.Image, Color.White, Color.DimGray)
         End Select
     End Sub
 End Class

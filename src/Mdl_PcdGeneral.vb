@@ -172,7 +172,7 @@ Module Mdl_PcdGeneral
         FirstPcdCmdReaded = True
 
         If DebugMode Then
-            WriteLogFile(New List(Of String) From {String.Format("PRC: {0}", method), String.Format("OS Culture = {0}", CType(OSCulture, Object)), String.Format("OS DateTime ShortDatePattern = {0}", OSCulture.DateTimeFormat.ShortDatePattern), String.Format("OS DateTime LongTimePattern = {0}", OSCulture.DateTimeFormat.LongTimePattern), String.Format("System date and time = {0} {1}", SystemDate, SystemTime)}, NameOf(GetSystemDateTime))
+            WriteLogFile(New List(Of String) From {String.Format("PRC: {0}", method), String.Format("OS Culture = {0}", OSCulture), String.Format("OS DateTime ShortDatePattern = {0}", OSCulture.DateTimeFormat.ShortDatePattern), String.Format("OS DateTime LongTimePattern = {0}", OSCulture.DateTimeFormat.LongTimePattern), String.Format("System date and time = {0} {1}", SystemDate, SystemTime)}, NameOf(GetSystemDateTime))
         End If
     End Sub
 
