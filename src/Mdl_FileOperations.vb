@@ -801,8 +801,7 @@ Module Mdl_FileOperations
                             ' collapsed. For example, a Value of "C:\\Data\\Out" becomes
                             ' "C:\Data\Out". The result is not checked here; TargetFilePath's
                             ' CanCreatePath test checks it.
-                            Dim pa = founds.Last().Value.Replace("\\", "\")
-                            Return pa
+                            Return founds.Last().Value.Replace("\\", "\")
                         End If
                     End If
                     If PcdTraces IsNot Nothing AndAlso PcdTraces.Count > 0 Then
@@ -810,8 +809,7 @@ Module Mdl_FileOperations
                             .Where(Function(x) x.Name.Equals(temp, comparison)) _
                             .FirstOrDefault
                         If trace IsNot Nothing Then
-                            Dim pt = trace.Value.Replace("\\", "\")
-                            Return pt
+                            Return trace.Value.Replace("\\", "\")
                         End If
                     End If
                 End If

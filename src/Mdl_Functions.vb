@@ -1753,8 +1753,7 @@ Module Mdl_Functions
    Public Function AssemblyFrameWork() As String
 
       Try
-         Dim ma As String = Assembly.GetExecutingAssembly.CustomAttributes.FirstOrDefault(Function(a) a.AttributeType Is GetType(Runtime.Versioning.TargetFrameworkAttribute)).NamedArguments(0).TypedValue.Value.ToString
-         Return ma
+         Return Assembly.GetExecutingAssembly.CustomAttributes.FirstOrDefault(Function(a) a.AttributeType Is GetType(Runtime.Versioning.TargetFrameworkAttribute)).NamedArguments(0).TypedValue.Value.ToString
       Catch ex As Exception
       End Try
       Return Nothing

@@ -40,8 +40,7 @@ Namespace XlGlobal
             ' without Cells are dropped, and the rest are ordered by the length and then the text
             ' of their first ColLetter, so "B" comes before "AA". Nothing is returned when
             ' no candidate is left.
-            Dim result = New ReportRange() {report(11), report(12), report(13)}.Where(Function(x) x IsNot Nothing AndAlso x.Cells IsNot Nothing).OrderBy(Function(l) If(l.Cells.Item(0).ColLetter, String.Empty).Length).ThenBy(Function(l) l.Cells.Item(0).ColLetter).FirstOrDefault
-            Return result
+            Return New ReportRange() {report(11), report(12), report(13)}.Where(Function(x) x IsNot Nothing AndAlso x.Cells IsNot Nothing).OrderBy(Function(l) If(l.Cells.Item(0).ColLetter, String.Empty).Length).ThenBy(Function(l) l.Cells.Item(0).ColLetter).FirstOrDefault
         End Function
 
         Public Function EvaluateErrorString(report As BindingList(Of ReportRange)) As String
