@@ -147,13 +147,13 @@ Partial Class FormFirst
                 If Not String.IsNullOrEmpty(name) Then
                     ' The saved name is searched by Value across every dictionary from
                     ' AllCultureStrings, and the item is picked by the Key found; when none
-                    ' contains it, ddd is the default pair, no item matches, IndexOf gives -1 and
+                    ' contains it, namePair is the default pair, no item matches, IndexOf gives -1 and
                     ' the box is left without a selection.
-                    Dim ddd As KeyValuePair(Of String, String) = outPutFileNameAll _
+                    Dim namePair As KeyValuePair(Of String, String) = outPutFileNameAll _
                                                            .FirstOrDefault(Function(d) d.ContainsValue(name)) _
                                                            .FirstOrDefault(Function(ff) ff.Value = name)
 
-                    Dim ccb As KeyValuePair(Of String, String) = cb.Items.Cast(Of KeyValuePair(Of String, String)).FirstOrDefault(Function(p) p.Key = ddd.Key)
+                    Dim ccb As KeyValuePair(Of String, String) = cb.Items.Cast(Of KeyValuePair(Of String, String)).FirstOrDefault(Function(p) p.Key = namePair.Key)
                     cb.SelectedIndex = cb.Items.IndexOf(ccb)
                 End If
 
