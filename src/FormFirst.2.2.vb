@@ -50,9 +50,7 @@ Partial Public Class FormFirst
         Catch ex As UnauthorizedAccessException
             ' A new TopMost form is the owner, so the message appears in front of other windows
             ' even though this form is not built yet.
-            Using frmOwner As New Form With {.TopMost = True}
-                MessageBox.Show(frmOwner, ex.Message, strErrHead, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(ex.Message, strErrHead, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
 
         Catch ex As Exception
@@ -111,9 +109,7 @@ Partial Public Class FormFirst
             If Not File.Exists(AppInformations.LicenseOrLicenseRequestFile) Then
                 If WindowPcd() > 0 AndAlso Not EqualUserPrivileg(False) Then
                     strMessage = LangString("Msg_DiffUserPrivilegesCloseApp")
-                    Using frmOwner As New Form With {.TopMost = True}
-                        MessageBox.Show(frmOwner, strMessage, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    End Using
+                    ShowOnTop(strMessage, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Application.Exit()
                     Return
                 End If

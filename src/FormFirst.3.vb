@@ -71,9 +71,7 @@ Partial Public Class FormFirst
         Catch ex1 As UnauthorizedAccessException
             ' A new topmost window owns the box so the error is not hidden behind other windows
             ' while this form is still being built.
-            Using owner As New Form With {.TopMost = True}
-                MessageBox.Show(owner, ex1.Message, StrPrName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(ex1.Message, StrPrName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             ' As when the folder cannot be created, End stops the whole application at once.
             End
         Catch ex As Exception

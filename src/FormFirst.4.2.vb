@@ -190,10 +190,7 @@ Partial Public Class FormFirst
                 If loadedManual Then
                     sMsg = "ConfigType: " & AsciiReport.ConfigType & vbNewLine & LangString("Msg_WrongConfig")
                     UpdateStatusLabel(LangString("Msg_WrongConfig"), StatusFirst, True)
-                    Using owner As New Form With {.TopMost = True}
-                        MessageBox.Show(owner,
-                                        sMsg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    End Using
+                    ShowOnTop(sMsg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
                 AddHandler DgvAsciiValues.CurrentCellChanged, AddressOf DgvAsciiValues_CurrentCellChanged
                 Exit Sub
@@ -366,20 +363,14 @@ Partial Public Class FormFirst
 
                     If loadedManual Then
                         sMsg = LangString("Msg_FileConvertError")
-                        Using owner As New Form With {.TopMost = True}
-                            MessageBox.Show(owner,
-                                            sMsg.Replace("{0}", convFile), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        End Using
+                        ShowOnTop(sMsg.Replace("{0}", convFile), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                 Else
                     sMsg = "ConfigType: " & ExcelReport.ConfigType & vbNewLine & LangString("Msg_WrongConfig")
                     UpdateStatusLabel(LangString("Msg_WrongConfig"), StatusFirst, True)
 
                     If loadedManual Then
-                        Using owner As New Form With {.TopMost = True}
-                            MessageBox.Show(owner,
-                                            sMsg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        End Using
+                        ShowOnTop(sMsg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         TbConfigFile.SelectAll()
                         TbConfigFile.Focus()
@@ -554,10 +545,7 @@ Partial Public Class FormFirst
                                 UpdateStatusLabel(msg, StatusFirst, True)
 
                                 msg = LangString("Msg_MissingConfig")
-                                Using owner As New Form With {.TopMost = True}
-                                    MessageBox.Show(owner,
-                                                    msg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                                End Using
+                                ShowOnTop(msg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Case Else
                                 '> 1 Filenames in combobox means that the user loaded more one file to convert
                                 If CbFileName.Items?.Count > 1 Then

@@ -485,9 +485,7 @@ Partial Public Class FormFirst
 
             ' Button2 (No) is the default, so Enter does not reset. Cancel behaves like No. The
             ' new topmost owner keeps the box in front.
-            Using owner As New Form With {.TopMost = True}
-            If MessageBox.Show(owner,
-                               MsgTxt,
+            If ShowOnTop(MsgTxt,
                                FormTitle(False, False),
                                MessageBoxButtons.YesNoCancel,
                                MessageBoxIcon.Question,
@@ -497,7 +495,6 @@ Partial Public Class FormFirst
 
                 LoadSettings()
             End If
-            End Using
 
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)
@@ -561,15 +558,12 @@ Partial Public Class FormFirst
         If TbConfigFile.Text.Length > 3 Then
             Dim msgTxt As String = LangString("Msg_SwitchDesign")
 
-            Using owner As New Form With {.TopMost = True}
-            If MessageBox.Show(owner,
-                               msgTxt,
+            If ShowOnTop(msgTxt,
                                FormTitle(False, False),
                                MessageBoxButtons.YesNoCancel,
                                MessageBoxIcon.Question) <> DialogResult.Yes Then
                 Exit Sub
             End If
-            End Using
         End If
 
         ' The data is recreated before the grid binds to it. FillDgvReportData("") then resets the

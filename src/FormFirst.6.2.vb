@@ -168,11 +168,7 @@ Partial Public Class FormFirst
             If cbo.SelectedIndex = curLanguageIndex Then Exit Sub
             Dim msg As String = LangString("Msg_ChangeLanguage")
             ' The owner is a new top-most form, so the question appears above other windows.
-            Dim answer As DialogResult
-            Using ownerForm As New Form With {.TopMost = True}
-                answer = MessageBox.Show(ownerForm, msg, FormTitle(False, False), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            End Using
-            If answer = DialogResult.Yes Then
+            If ShowOnTop(msg, FormTitle(False, False), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                 ChangeLanguage(cbo.SelectedIndex)
                 Dim rsx As ResourceManager
                 ' Index 0 uses the key without a suffix and later indexes append the index, so

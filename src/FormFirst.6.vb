@@ -393,9 +393,7 @@ Skip:
 
                     ' A new TopMost form is used as the owner so the message box appears above
                     ' other windows.
-                    Using owner As New Form With {.TopMost = True}
-                        MessageBox.Show(owner, ErrMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    End Using
+                    ShowOnTop(ErrMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
 
                 Exit Sub
@@ -570,9 +568,7 @@ Skip:
                         UpdateStatusLabel(ErrMsg.Replace("{0}", sNewFile), StatusFirst, True)
                         If loadedManual Then
                             ErrMsg = LangString("Msg_FileConvertError", False)
-                            Using owner As New Form With {.TopMost = True}
-                                MessageBox.Show(owner, ErrMsg.Replace("{0}", sNewFile), FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                            End Using
+                            ShowOnTop(ErrMsg.Replace("{0}", sNewFile), FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End If
                     Case Else
                         '-- Leere Report
@@ -588,9 +584,7 @@ Skip:
                         FillDgvReportData(sNewFile)
                         FillGeneralExcelTraces(XlTFSource)
                         If loadedManual Then
-                            Using owner As New Form With {.TopMost = True}
-                                MessageBox.Show(owner, ErrMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                            End Using
+                            ShowOnTop(ErrMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End If
                 End Select
 

@@ -95,9 +95,7 @@ Partial Public Class FormFirst
 
                             ' A new TopMost form is used as the owner so the error box opens above
                             ' other windows.
-                            Using ownerForm As New Form With {.TopMost = True}
-                                MessageBox.Show(ownerForm, infoMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                            End Using
+                            ShowOnTop(infoMsg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Select
 
                 End If

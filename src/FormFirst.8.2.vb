@@ -447,10 +447,8 @@ Partial Public Class FormFirst
                             msg = LangString("Msg_CantExportAscii")
                             ' The owner form is TopMost so the message is not hidden behind other
                             ' windows.
-                            Using owner As New Form With {.TopMost = True}
-                                MessageBox.Show(owner, msg, FormTitle(False, False),
-                                            MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                            End Using
+                            ShowOnTop(msg, FormTitle(False, False),
+                                        MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End If
                     End If
                     StopProgressBar(StStripFirst)

@@ -208,10 +208,7 @@ Partial Public Class FormFirst
         Try
             Const resFlag As String = "Msg_ResetSettings"
             Dim msg As String = LangString(resFlag, False)
-            Dim dgResult As DialogResult
-            Using owner As New Form With {.TopMost = True}
-                dgResult = MessageBox.Show(owner, msg, FormTitle(True), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
-            End Using
+            Dim dgResult As DialogResult = ShowOnTop(msg, FormTitle(True), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
             If dgResult = DialogResult.Yes Then
                 AppSettings = JsonHandling.GetAppSettings(SettingsFile, True, 0)
                 LoadSettings()
@@ -270,10 +267,7 @@ Partial Public Class FormFirst
         If TbXlConfigFile.Text.Length > 3 Then
             Const resFlag As String = "Msg_SwitchDesign"
             Dim msg As String = LangString(resFlag, False)
-            Dim dgResult As DialogResult
-            Using owner As New Form With {.TopMost = True}
-                dgResult = MessageBox.Show(owner, msg, FormTitle(True), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
-            End Using
+            Dim dgResult As DialogResult = ShowOnTop(msg, FormTitle(True), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
             If dgResult <> DialogResult.Yes Then Exit Sub
         End If
 
@@ -551,10 +545,7 @@ Partial Public Class FormFirst
                 Const resFlag As String = "Msg_ChangeLanguage"
 
                 Dim msg As String = LangString(resFlag, False)
-                Dim dgResult As DialogResult
-                Using owner As New Form With {.TopMost = True}
-                    dgResult = MessageBox.Show(owner, msg, FormTitle(True), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                End Using
+                Dim dgResult As DialogResult = ShowOnTop(msg, FormTitle(True), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If dgResult = DialogResult.Yes Then
                     ChangeLanguage(cbSender.SelectedIndex)
 

@@ -86,9 +86,7 @@ Module Mdl_Extensions
                 Dim strNewMessage As String = $"<{caller}>{Environment.NewLine}{Environment.NewLine}{config}"
                 ' The new TopMost form acts as owner, which keeps the box in front of other
                 ' windows.
-                Using owner As New Form With {.TopMost = True}
-                    MessageBox.Show(owner, strNewMessage, $"{Application.ProductName} {appVersion}", MessageBoxButtons.OK, msgIcon)
-                End Using
+                ShowOnTop(strNewMessage, $"{Application.ProductName} {appVersion}", MessageBoxButtons.OK, msgIcon)
             End If
             'write message to file
             If Not IO.Directory.Exists(WorkingPath) Then
@@ -107,13 +105,9 @@ Module Mdl_Extensions
                 tw.WriteLine($"{tday}; Version {appVersion}; <{caller}>; {config}")
             End Using
         Catch ex As UnauthorizedAccessException
-            Using owner As New Form With {.TopMost = True}
-                MessageBox.Show(owner, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Catch ex As Exception
-            Using owner As New Form With {.TopMost = True}
-                MessageBox.Show(owner, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -137,10 +131,18 @@ Module Mdl_Extensions
         strConfig = (exception.Message & strStackTrace).Replace(vbNewLine, "; ")
         If onlyPath Then strConfig &= $"{vbNewLine}{vbNewLine}{IO.Path.GetDirectoryName(strFile)}"
 
-        Using owner As New Form With {.TopMost = True}
-            MessageBox.Show(owner, strConfig, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
-        End Using
+        ShowOnTop(strConfig, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
+
+    ''' <summary>
+    ''' Shows a message box owned by a new TopMost form, which keeps the box in front of other
+    ''' windows, and disposes that form with its window handle once the box is closed.
+    ''' </summary>
+    Public Function ShowOnTop(text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon, Optional defaultButton As MessageBoxDefaultButton = MessageBoxDefaultButton.Button1) As DialogResult
+        Using owner As New Form With {.TopMost = True}
+            Return MessageBox.Show(owner, text, caption, buttons, icon, defaultButton)
+        End Using
+    End Function
 
     <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")>
     Public Sub AddItem(Of T)(ByRef arr As T(), item As T)

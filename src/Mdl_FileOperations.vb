@@ -162,9 +162,7 @@ Module Mdl_FileOperations
                 ' wrapped in angle brackets, which is the same form OpenTarget extracts a path
                 ' from.
                 Dim s As String = (exIo.Message + " <" + FilePath + ">").Replace(vbCrLf, "; ")
-                Using owner As New Form With {.TopMost = True}
-                    MessageBox.Show(owner, s, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                End Using
+                ShowOnTop(s, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Return True
         End Try

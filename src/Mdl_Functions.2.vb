@@ -78,9 +78,7 @@ Module Mdl_Functions
 
             If showDimension IsNot Nothing Then fnl = showDimension & vbNewLine & fnl
             If ShowMsg = True Then
-                Using owner As New Form With {.TopMost = True}
-                    MessageBox.Show(owner, fnl, Application.ProductName & " " & vers, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                End Using
+                ShowOnTop(fnl, Application.ProductName & " " & vers, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
 
             If Directory.Exists(WorkingPath) = False Then WorkingPath = Application.StartupPath
@@ -96,13 +94,9 @@ Module Mdl_Functions
             End Using
 
         Catch unexcept As UnauthorizedAccessException
-            Using owner As New Form With {.TopMost = True}
-                MessageBox.Show(owner, ex.Message, RoutineName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(ex.Message, RoutineName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Catch e As Exception
-            Using owner As New Form With {.TopMost = True}
-                MessageBox.Show(owner, ex.Message, RoutineName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(ex.Message, RoutineName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -123,9 +117,7 @@ Module Mdl_Functions
         End If
         Dim fnl As String = (ex.Message & Fehlermeldung).Replace(vbNewLine, "; ")
         If onlyPath = True Then fnl += vbNewLine & vbNewLine & Path.GetDirectoryName(strFile)
-        Using owner As New Form With {.TopMost = True}
-            MessageBox.Show(owner, fnl, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
-        End Using
+        ShowOnTop(fnl, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
     ''' <summary>
@@ -1130,9 +1122,7 @@ Module Mdl_Functions
             ShowErrorMessage(unexcept, sPath, False)
             Return False
         Catch e As Exception
-            Using owner As New Form With {.TopMost = True}
-                MessageBox.Show(owner, e.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(e.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
 
@@ -1150,9 +1140,7 @@ Module Mdl_Functions
                 Return ua.DirectoryPermissionsExist(WorkingPath, sFile, "FileWrite")
             End If
         Catch e As Exception
-            Using owner As New Form With {.TopMost = True}
-                MessageBox.Show(owner, e.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(e.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Return False
     End Function
@@ -1224,20 +1212,14 @@ Module Mdl_Functions
                     ' Use is False. A Nothing Row equals "" in VB comparison and counts as
                     ' missing.
                     If Not ExcelReport.Report(6).Use Or ExcelReport.Report(6).Row = "" Then
-                        Using owner As New Form With {.TopMost = True}
-                            MessageBox.Show(owner,
-                                            LangString("Msg_CharsNeeded"),
-                                            FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        End Using
+                        ShowOnTop(LangString("Msg_CharsNeeded"),
+                                        FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Return False
                     End If
                 Case Else
                     If Not ExcelReport.Report(6).Use Or ExcelReport.Report(6).Column = "" Then
-                        Using owner As New Form With {.TopMost = True}
-                            MessageBox.Show(owner,
-                                            LangString("Msg_CharsNeeded"),
-                                            FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        End Using
+                        ShowOnTop(LangString("Msg_CharsNeeded"),
+                                        FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Return False
                     End If
             End Select
@@ -1636,9 +1618,7 @@ Module Mdl_Functions
         Catch ex As IOException
             If showMsg = True Then
                 Dim err As String = (ex.Message & " <" & FilePath & ">").Replace(vbNewLine, "; ")
-                Using owner As New Form With {.TopMost = True}
-                    MessageBox.Show(owner, err, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                End Using
+                ShowOnTop(err, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Return True
         End Try

@@ -1112,10 +1112,8 @@ Module Mdl_Functions
             Return FileAccess.DirectoryPermissionsExist(WorkingPath, sFile)
          End If
       Catch ex As Exception
-         Using owner As New Form With {.TopMost = True}
-            MessageBox.Show(owner, ex.Message, Application.ProductName,
+            ShowOnTop(ex.Message, Application.ProductName,
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
-         End Using
       End Try
 
       Return False
@@ -1190,10 +1188,8 @@ Module Mdl_Functions
                   ' Or evaluates both sides. Comparing Row with an empty string also matches
                   ' Nothing in Visual Basic.
                   If Not .Use Or .Row = "" Then
-                     Using owner As New Form With {.TopMost = True}
-                        MessageBox.Show(owner, LangString("Msg_CharsNeeded", False), FormTitle(True),
+                        ShowOnTop(LangString("Msg_CharsNeeded", False), FormTitle(True),
                         MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                     End Using
                      Return False
                   Else
                      Return True
@@ -1202,10 +1198,8 @@ Module Mdl_Functions
                Case Else
 
                   If Not .Use Or .Column = "" Then
-                     Using owner As New Form With {.TopMost = True}
-                        MessageBox.Show(owner, LangString("Msg_CharsNeeded", False), FormTitle(True),
+                        ShowOnTop(LangString("Msg_CharsNeeded", False), FormTitle(True),
                         MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                     End Using
                      Return False
                   Else
                      Return True
@@ -1776,13 +1770,9 @@ Module Mdl_Functions
          Return logFile
 
       Catch ex As UnauthorizedAccessException
-         Using owner As New Form With {.TopMost = True}
-            MessageBox.Show(owner, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-         End Using
+            ShowOnTop(ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
       Catch ex As Exception
-         Using owner As New Form With {.TopMost = True}
-            MessageBox.Show(owner, ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-         End Using
+            ShowOnTop(ex.Message, methodName, MessageBoxButtons.OK, MessageBoxIcon.Error)
       End Try
 
       Return Nothing

@@ -81,9 +81,7 @@ Module Mdl_PcdGeneral
                     If showMsg Then
                         Dim msg As String = LangString("Msg_DiffUserPrivileges") '"Pc-dmis and VelviLin must have the same user privileges (run as user or run as administrator)!"
                         ' A TopMost owner form keeps the message box above other windows.
-                        Using mForm As New Form With {.TopMost = True}
-                            MessageBox.Show(mForm, msg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        End Using
+                        ShowOnTop(msg, FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
                     Return False
                 Else

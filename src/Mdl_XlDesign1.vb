@@ -891,10 +891,8 @@ Module Mdl_XlDesign1
 
 				' A new TopMost form is the owner so the warning shows in front of other windows
 				' while Excel is open.
-				Using ownerForm As New Form With {.TopMost = True}
-					MessageBox.Show(ownerForm, wrnString, FormTitle(False, False),
-									MessageBoxButtons.OK, MessageBoxIcon.Warning)
-				End Using
+				ShowOnTop(wrnString, FormTitle(False, False),
+								MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
 				Return False
 

@@ -77,9 +77,7 @@ Module Mdl_XlGeneral
                 Return xFile
             End If
         Catch nullEx As UnauthorizedAccessException
-            Using owner As New Form With {.TopMost = True}
-                MessageBox.Show(owner, nullEx.Message, mName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            End Using
+            ShowOnTop(nullEx.Message, mName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Catch ex As Exception
             WriteErrorMessage(ex, True, Nothing)
         End Try
@@ -142,9 +140,7 @@ Module Mdl_XlGeneral
                     ' function still returns False.
                     If IsBookOpenEx(xlsBook) Then
                         Dim msg As String = LangString("Msg_FileInUse")
-                        Using owner As New Form With {.TopMost = True}
-                            MessageBox.Show(owner, msg.Replace("{0}", xlsBook), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        End Using
+                        ShowOnTop(msg.Replace("{0}", xlsBook), FormTitle(False, False), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
                 End If
             End If

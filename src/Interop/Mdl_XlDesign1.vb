@@ -293,9 +293,7 @@ Friend Module Mdl_XlDesign1
                 Dim msg = LangString("Msg_WrongSequence", False)
                 ' The throwaway TopMost form serves as the owner so the warning is not hidden
                 ' behind the Excel window.
-                Using owner As New Form With {.TopMost = True}
-                    MessageBox.Show(owner, msg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                End Using
+                ShowOnTop(msg, FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If
 

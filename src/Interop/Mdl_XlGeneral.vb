@@ -237,10 +237,8 @@ Module Mdl_XlGeneral
                             Dim msgTxt As String = LangString("Msg_FileInUse", False)
                             ' A TopMost form is created as the owner, so the warning appears above
                             ' the Excel window.
-                            Using owner As New Form With {.TopMost = True}
-                                MessageBox.Show(owner, msgTxt.Replace("{0}", xlsBook),
-                                        FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                            End Using
+                            ShowOnTop(msgTxt.Replace("{0}", xlsBook),
+                                    FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         End If
                     End If
                 End If

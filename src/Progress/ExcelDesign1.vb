@@ -160,9 +160,7 @@ Public Class ExcelDesign1
                 Dim s As String = LangString("Msg_WrongSequence", False)
                 ' The message box is owned by a new topmost form so it appears above other
                 ' windows.
-                Using owner As New Form With {.TopMost = True}
-                    MessageBox.Show(owner, s, Mdl_Language.FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                End Using
+                ShowOnTop(s, Mdl_Language.FormTitle(True), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
             Return True

@@ -84,11 +84,9 @@ Public Class ExcelPro
                 ' no partial import happens.
                 If FileInUse(sFile, False) Then
                     Dim msg = LangString("Msg_FileInUse", False)
-                    Using owner As New Form With {.TopMost = True}
-                        MessageBox.Show(owner, msg.Replace("{0}", sFile),
-                                        FormTitle(True),
-                                        MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    End Using
+                    ShowOnTop(msg.Replace("{0}", sFile),
+                                    FormTitle(True),
+                                    MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Return Nothing
                 End If
             Else
