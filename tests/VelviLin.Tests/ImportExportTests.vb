@@ -147,12 +147,7 @@ Public Class ImportExportTests
             Dim file = Path.Combine(NewTempFolder(), "part.dfq")
             IO.File.WriteAllLines(file, QdasHeader.Concat({"K2004/1 1", QdasValues("10.05", "25.08")}))
 
-            Dim boxes As New List(Of String)
-            Using closer As New Timer With {.Interval = 200}
-                AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
-                closer.Start()
-                Import(form, ImportType.QDAS, file)
-            End Using
+            Dim boxes = MessageBoxesDuring(Sub() Import(form, ImportType.QDAS, file))
 
             Assert.Empty(boxes)
             Assert.Equal({10.05, 25.08}, AllDimensions(0).Characteristics.Select(Function(c) c.MEAS))

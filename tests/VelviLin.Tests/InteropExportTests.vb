@@ -307,12 +307,7 @@ TRACEFIELD TRACE_NAME=RUN TRACE_VALUE=1")
         Export(book)
         Swap(0, 1)
 
-        Dim boxes As New List(Of String)
-        Using closer As New Timer With {.Interval = 200}
-            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
-            closer.Start()
-            Export(book)
-        End Using
+        Dim boxes = MessageBoxesDuring(Sub() Export(book))
 
         Assert.Equal({LangString("Msg_WrongSequence", False)}, boxes)
         Dim sheet = ReadBook(book).GetSheet("Master")

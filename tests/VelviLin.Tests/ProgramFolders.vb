@@ -62,6 +62,19 @@ Module ProgramFolders
     End Sub
 
     ''' <summary>
+    ''' Runs action while the message boxes that open are closed, and returns their texts.
+    ''' </summary>
+    Public Function MessageBoxesDuring(action As Action) As List(Of String)
+        Dim boxes As New List(Of String)
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
+            closer.Start()
+            action()
+        End Using
+        Return boxes
+    End Function
+
+    ''' <summary>
     ''' A new empty folder for a test's files.
     ''' </summary>
     Public Function NewTempFolder() As String

@@ -293,12 +293,7 @@ Public Class ProgressExportTests
         Dim file = MakeTemplate(folder, "Master")
 
         ' An error box would wait for a click: any that opens is closed, and the test fails.
-        Dim boxes As New List(Of String)
-        Using closer As New Timer With {.Interval = 200}
-            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
-            closer.Start()
-            ExportExcel(form, file, True)
-        End Using
+        Dim boxes = MessageBoxesDuring(Sub() ExportExcel(form, file, True))
 
         Assert.Empty(boxes)
         Dim first = ReadBook(file).GetSheet(ReportSheet(1, 1))
@@ -445,12 +440,7 @@ Public Class ProgressExportTests
         chars.RemoveAt(2)
         UsedCharList = chars.ToList
 
-        Dim boxes As New List(Of String)
-        Using closer As New Timer With {.Interval = 200}
-            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
-            closer.Start()
-            ExportExcel(form, file)
-        End Using
+        Dim boxes = MessageBoxesDuring(Sub() ExportExcel(form, file))
 
         Assert.Equal({LangString("Msg_WrongSequence", False)}, boxes)
         Dim sh = ReadBook(file).GetSheet("Measures")

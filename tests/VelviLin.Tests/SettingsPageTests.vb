@@ -338,16 +338,14 @@ Public Class SettingsPageTests
         Dim grid = form.DgvReportData
         Dim column = form.DgvReportDataCol3.Index
 
-        Dim boxes As New List(Of String)
-        Using closer As New Timer With {.Interval = 200}
-            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
-            closer.Start()
-            ClickCell(grid, column, 0)
-            ' F2 opens the cell; Mono opens it on a typed letter or digit only.
-            Run(grid, "WndProc", Message.Create(grid.Handle, &H100, New IntPtr(Keys.F2), IntPtr.Zero))
-            Run(grid, "WndProc", Message.Create(grid.Handle, &H102, New IntPtr(AscW("-"c)), IntPtr.Zero))
-            ClickCell(grid, column, 1)
-        End Using
+        Dim boxes = MessageBoxesDuring(
+            Sub()
+                ClickCell(grid, column, 0)
+                ' F2 opens the cell; Mono opens it on a typed letter or digit only.
+                Run(grid, "WndProc", Message.Create(grid.Handle, &H100, New IntPtr(Keys.F2), IntPtr.Zero))
+                Run(grid, "WndProc", Message.Create(grid.Handle, &H102, New IntPtr(AscW("-"c)), IntPtr.Zero))
+                ClickCell(grid, column, 1)
+            End Sub)
 
         Assert.Empty(boxes)
         Assert.Equal("", ExcelReport.Report(0).Column)
@@ -386,12 +384,7 @@ Public Class SettingsPageTests
         Dim designFile = Path.Combine(NewTempFolder(), "sheet.json")
         JsonHandling.WriteJsonFile(designFile, New ExcelDesign With {.ConfigType = ConfigType.EXCEL})
 
-        Dim boxes As New List(Of String)
-        Using closer As New Timer With {.Interval = 200}
-            AddHandler closer.Tick, Sub() CloseMessageBoxes(boxes)
-            closer.Start()
-            Run(form, "AsciiConfig_DragDrop", form.TbAsciiConfigFile, New DragEventArgs(New DataObject(DataFormats.FileDrop, {designFile}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None))
-        End Using
+        Dim boxes = MessageBoxesDuring(Sub() Run(form, "AsciiConfig_DragDrop", form.TbAsciiConfigFile, New DragEventArgs(New DataObject(DataFormats.FileDrop, {designFile}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)))
 
         Assert.Single(boxes)
         Assert.Equal(ConfigType.ASCII, AsciiReport.ConfigType)
