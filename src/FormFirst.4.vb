@@ -644,13 +644,12 @@ Partial Public Class FormFirst
     End Sub
 
     ''' <summary>
-    ''' The tooltip shows the selected item. With no selection the index is -1, the lookup throws,
-    ''' and the exception is caught here.
+    ''' The tooltip shows the selected item; with no selection none is set.
     ''' </summary>
     Private Sub ComboBox_MouseHover(sender As Object, e As EventArgs)
         Try
             Dim cb As ComboBox = DirectCast(sender, ComboBox)
-            If cb.Items.Count > 0 Then Me.ToolTip1.SetToolTip(cb, cb.Items(cb.SelectedIndex).ToString)
+            If cb.SelectedIndex >= 0 Then Me.ToolTip1.SetToolTip(cb, cb.Items(cb.SelectedIndex).ToString)
         Catch ex As Exception
             Stop
         End Try

@@ -22,7 +22,8 @@ Module Mdl_FileOperations
 
     ''' <summary>
     ''' Uses Encoding.Default, which on .NET Framework is the system ANSI code page rather than
-    ''' UTF-8. There is no Try block, so a missing or locked file throws to the caller.
+    ''' UTF-8, unless the file starts with a byte order mark. There is no Try block, so a missing
+    ''' or locked file throws to the caller.
     ''' </summary>
     Public Function ReadFile(sFile As String) As List(Of String)
         Dim content =
@@ -34,20 +35,20 @@ Module Mdl_FileOperations
     End Function
 
     ''' <summary>
-    ''' The writing counterpart of ReadFile. If no encoding is passed, it writes UTF-8 without a
-    ''' byte order mark, so a file read back by ReadFile is decoded with a different encoding.
+    ''' The writing counterpart of ReadFile. If no encoding is passed, it writes UTF-8 with a byte
+    ''' order mark, by which ReadFile reads it back as UTF-8.
     ''' </summary>
     Public Sub WriteFileContent(sFile As String, content As List(Of String), Optional encoding As Encoding = Nothing)
 
         Try
-            ' An empty path or a Nothing list returns without writing. Any exception from the
-            ' write is caught and ignored, so the caller gets no sign that it failed.
+            ' An empty path or a Nothing list returns without writing. A failed write is reported.
             If String.IsNullOrEmpty(sFile) OrElse content Is Nothing Then Exit Sub
-            ' False tells UTF8Encoding not to emit a BOM.
-            If encoding Is Nothing Then encoding = New UTF8Encoding(False)
+            ' True tells UTF8Encoding to emit a BOM.
+            If encoding Is Nothing Then encoding = New UTF8Encoding(True)
 
             File.WriteAllLines(sFile, content, encoding)
         Catch ex As Exception
+            WriteErrorMessage(ex, True, "WriteFileContent", MessageBoxIcon.Hand)
         End Try
     End Sub
 
@@ -365,7 +366,7 @@ Module Mdl_FileOperations
                         Try
                             File.Delete(sFile)
                         Catch exIo As Exception
-                            Stop
+                            WriteErrorMessage(exIo, True, "OpenAFile", MessageBoxIcon.Hand)
                         End Try
                     End If
                 End If
@@ -486,8 +487,7 @@ Module Mdl_FileOperations
             For Each item As String In namesAtIni
                 ' in welchem Cultur-Dic enthalten?
                 Dim kvp As KeyValuePair(Of String, String) =
-                        sa _
-                            .FirstOrDefault(Function(x) x.ContainsValue(item)) _
+                        If(sa.FirstOrDefault(Function(x) x.ContainsValue(item)), New Dictionary(Of String, String)) _
                             .FirstOrDefault(Function(k) k.Value.Equals(item))
                 If kvp.Key IsNot Nothing Then
                     ' The key's position picks the part: 0 part description, 1 part number, 2
@@ -514,9 +514,10 @@ Module Mdl_FileOperations
                 fileNames.Add("NameLess")
             End If
             If oFile.UseCounter OrElse withTimeStamp Then
-                ' The counter continues the series for the joined name. With parts "Bracket" and
-                ' "A12", sep "_" and an existing "Bracket_A12_0004.txt", the counter is "0005".
-                Dim counter As String = FileCount(filepath, String.Join(sep, fileNames), sep, oFile.FileExtension)
+                ' The counter continues the series for the joined, cleaned name. With parts
+                ' "Bracket" and "A/12", sep "_" and an existing "Bracket_A_12_0004.txt", the counter
+                ' is "0005".
+                Dim counter As String = FileCount(filepath, CleanFilename(String.Join(sep, fileNames)), sep, oFile.FileExtension)
                 fileNames.Add(counter)
             End If
 
@@ -607,13 +608,13 @@ Module Mdl_FileOperations
             If Not Directory.Exists(filepath) Then Return Nothing
 
             ' When there is no file name and no main Excel file but a second file exists, the name
-            ' becomes "NameLess" with the second file's extension, placed in the second file's
-            ' folder. That file is copied there unless the design is XlDesign2.
+            ' becomes "NameLess" with the second file's extension, placed in the output folder.
+            ' That file is copied there unless the design is XlDesign2.
             If String.IsNullOrEmpty(fileName) AndAlso startParam.ExcelFile Is Nothing AndAlso
                startParam.SecondExcelFile IsNot Nothing Then
                 Dim fileExtension As String = Path.GetExtension(startParam.SecondExcelFile)
                 fileName = Path.Combine(
-                    Path.GetDirectoryName(startParam.SecondExcelFile),
+                    filepath,
                     $"{"NameLess"}{fileExtension}")
                 If ExcelReport.DesignType <> XlDesignType.XlDesign2 AndAlso
                    File.Exists(startParam.SecondExcelFile) Then
@@ -656,8 +657,7 @@ Module Mdl_FileOperations
             For Each item As String In namesAtIni
                 ' in welchem Cultur-Dic enthalten?
                 Dim kvp As KeyValuePair(Of String, String) =
-                        sa _
-                            .FirstOrDefault(Function(x) x.ContainsValue(item)) _
+                        If(sa.FirstOrDefault(Function(x) x.ContainsValue(item)), New Dictionary(Of String, String)) _
                             .FirstOrDefault(Function(k) k.Value.Equals(item))
                 If kvp.Key IsNot Nothing Then
                     Select Case Array.IndexOf(dictLang.Keys.ToArray(), kvp.Key)
@@ -684,7 +684,7 @@ Module Mdl_FileOperations
                 fileNames.Add(Path.GetFileNameWithoutExtension(fileName))
             End If
             If xxlOutput.UseCounter OrElse withTimeStamp Then
-                Dim counter As String = FileCount(filepath, String.Join(sep, fileNames), sep, Path.GetExtension(fileName))
+                Dim counter As String = FileCount(filepath, CleanFilename(String.Join(sep, fileNames)), sep, Path.GetExtension(fileName))
                 fileNames.Add(counter)
             End If
             Dim excelFile As String = CleanFilename(String.Join(sep, fileNames))

@@ -268,6 +268,35 @@ Public Class ImportExportTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A part number with a character that file names can't hold continues the series of its
+    ''' cleaned name, and a name entry that no language knows adds nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub AsciiReportCounterFollowsCleanedNameBesideUnknownEntry()
+        Using form = NewMainWindow()
+            Dim file = Path.Combine(NewTempFolder(), "part.dfq")
+            IO.File.WriteAllLines(file, QdasHeader.Select(Function(l) l.Replace("A-123", "A/123")).Concat({QdasValues("10.05", "25.08")}))
+            Import(form, ImportType.QDAS, file)
+            Dim outFolder = Path.Combine(NewTempFolder(), "X:\out")
+            Directory.CreateDirectory(outFolder)
+            IO.File.WriteAllText(Path.Combine(outFolder, "Bracket_A_123_0001.csv"), "0001")
+            AsciiReport = New AsciiDesign With {.ConfigType = ConfigType.ASCII}
+            AsciiReport.OutputFile.Path = outFolder
+            AsciiReport.OutputFile.Name = New List(Of String) From {LangString("CbAscOutputFileNameItem0"), "Unknown", LangString("CbAscOutputFileNameItem1")}
+            AsciiReport.OutputFile.UseCounter = True
+            AsciiReport.OutputValues.AscValue.Add(New Asc_Values With {.ID = DescriptAscReportDesign()("ID")})
+            LicenseValid = True
+            AppSettings.Export = ExportType.ASCII
+
+            Dim boxes = MessageBoxesDuring(Sub() CallPrivate(form, "ExportAscii", False))
+
+            Assert.Empty(boxes)
+            Assert.Equal("0001", IO.File.ReadAllText(Path.Combine(outFolder, "Bracket_A_123_0001.csv")))
+            Assert.True(IO.File.Exists(Path.Combine(outFolder, "Bracket_A_123_0002.csv")))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AsciiDesignIsSavedAndLoaded()
         ResetProgramState()
