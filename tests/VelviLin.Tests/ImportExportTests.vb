@@ -239,6 +239,21 @@ Public Class ImportExportTests
     End Sub
 
     ''' <summary>
+    ''' Exports the ID column of the imported part, licensed, as an ASCII report into outFolder, its
+    ''' name made of names and a counter; returns the texts of the message boxes shown.
+    ''' </summary>
+    Private Shared Function ExportCountedAscii(form As FormFirst, outFolder As String, ParamArray names As String()) As List(Of String)
+        AsciiReport = New AsciiDesign With {.ConfigType = ConfigType.ASCII}
+        AsciiReport.OutputFile.Path = outFolder
+        AsciiReport.OutputFile.Name = names.ToList
+        AsciiReport.OutputFile.UseCounter = True
+        AsciiReport.OutputValues.AscValue.Add(New Asc_Values With {.ID = DescriptAscReportDesign()("ID")})
+        LicenseValid = True
+        AppSettings.Export = ExportType.ASCII
+        Return MessageBoxesDuring(Sub() CallPrivate(form, "ExportAscii", False))
+    End Function
+
+    ''' <summary>
     ''' With the counter on, the next report follows the highest one already in the folder, in
     ''' whatever order the folder lists them, and overwrites none.
     ''' </summary>
@@ -253,15 +268,8 @@ Public Class ImportExportTests
             For Each n In {"0001", "0002", "0005", "0003", "0004"}
                 IO.File.WriteAllText(Path.Combine(outFolder, $"Bracket_A-123_{n}.csv"), n)
             Next
-            AsciiReport = New AsciiDesign With {.ConfigType = ConfigType.ASCII}
-            AsciiReport.OutputFile.Path = outFolder
-            AsciiReport.OutputFile.Name = New List(Of String) From {LangString("CbAscOutputFileNameItem0"), LangString("CbAscOutputFileNameItem1")}
-            AsciiReport.OutputFile.UseCounter = True
-            AsciiReport.OutputValues.AscValue.Add(New Asc_Values With {.ID = DescriptAscReportDesign()("ID")})
-            LicenseValid = True
-            AppSettings.Export = ExportType.ASCII
 
-            CallPrivate(form, "ExportAscii", False)
+            ExportCountedAscii(form, outFolder, LangString("CbAscOutputFileNameItem0"), LangString("CbAscOutputFileNameItem1"))
 
             Assert.Equal("0005", IO.File.ReadAllText(Path.Combine(outFolder, "Bracket_A-123_0005.csv")))
             Assert.True(IO.File.Exists(Path.Combine(outFolder, "Bracket_A-123_0006.csv")))
@@ -281,15 +289,8 @@ Public Class ImportExportTests
             Dim outFolder = Path.Combine(NewTempFolder(), "X:\out")
             Directory.CreateDirectory(outFolder)
             IO.File.WriteAllText(Path.Combine(outFolder, "Bracket_A_123_0001.csv"), "0001")
-            AsciiReport = New AsciiDesign With {.ConfigType = ConfigType.ASCII}
-            AsciiReport.OutputFile.Path = outFolder
-            AsciiReport.OutputFile.Name = New List(Of String) From {LangString("CbAscOutputFileNameItem0"), "Unknown", LangString("CbAscOutputFileNameItem1")}
-            AsciiReport.OutputFile.UseCounter = True
-            AsciiReport.OutputValues.AscValue.Add(New Asc_Values With {.ID = DescriptAscReportDesign()("ID")})
-            LicenseValid = True
-            AppSettings.Export = ExportType.ASCII
 
-            Dim boxes = MessageBoxesDuring(Sub() CallPrivate(form, "ExportAscii", False))
+            Dim boxes = ExportCountedAscii(form, outFolder, LangString("CbAscOutputFileNameItem0"), "Unknown", LangString("CbAscOutputFileNameItem1"))
 
             Assert.Empty(boxes)
             Assert.Equal("0001", IO.File.ReadAllText(Path.Combine(outFolder, "Bracket_A_123_0001.csv")))
